@@ -1,0 +1,9 @@
+namespace BMDALI_Manager.Properties {
+    
+    
+    internal sealed partial class Settings {
+        
+        public Settings() {
+        }
+    }
+}
