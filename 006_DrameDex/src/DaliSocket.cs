@@ -1693,11 +1693,12 @@ namespace DrameDex
             int i, j;
             int nPos = 0;
             string sMacID;
-            string szMAC = GetMACAddress();
+            string szMAC;
             string sValidate, sKey;
 
             try
             {
+                szMAC = GetMACAddress();
                 OpenTextToFile("DaliMon.lic");
                 sKey = ReadKey();
                 CloseTextToFile();

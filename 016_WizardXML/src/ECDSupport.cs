@@ -36,13 +36,13 @@ namespace WizardXML
             strFileloc = strFileloc + ".XML";
 
             RenleLio.ECGs ecgLines = new RenleLio.ECGs();
-            if (_DALILine.PageHomeLoad(strFileloc, ref ecgLines) == false)
+            if (_DALILine.PageHomeLoad(strFileloc, out ecgLines) == false)
             {
                 strFileloc = access + @"\" + sIP;
                 strFileloc = strFileloc + "_" + nLine.ToString();
                 strFileloc = strFileloc + ".XML";
 
-                if (_DALILine.PageHomeLoad(strFileloc, ref ecgLines) == false)
+                if (_DALILine.PageHomeLoad(strFileloc, out ecgLines) == false)
                 {
                     return false;
                 }
