@@ -110,6 +110,90 @@ Public Class PELTARODongle
     End Function
 
     ''' <summary>
+    ''' Reads the licence of each key slot in turn into PELTAROLicenseInfo. The first slot whose key
+    ''' can't be found (four tries) or read is marked bad and ends the search; later slots keep what
+    ''' they held. A trial key (fewer than 999 runs) uses up one run each time.
+    ''' </summary>
+    Public Sub PELTARODongleAcquire()
+        Dim Dongle As Integer, Tries As Integer
+        Dim OpStatus As UInteger, OpValue As UInteger
+        Dim ReadBytes(255) As Byte
+        ' The session moves onto the keys read here, so the next challenge requests its slot again.
+        LastChallengeDongle = PELTAROMaxDongles + 1
+        For Dongle = 0 To PELTAROMaxDongles - 1
+            ' The first slot is requested with 2080 and every later one with 3104, as in
+            ' PELTARODongleChallenge.
+            Tries = 0
+            Do
+                OpStatus = oSentinelKey.SFNTGetLicense(CUInt(LorsalixDeveloperID), oSentinelKeysLicense.SOFTWARE_KEY, SentinelKeysLicense.LICENSEID, If(Dongle = 0, 2080UI, 3104UI))
+                Tries += 1
+            Loop While OpStatus <> SentinelKeysFunc.SP_SUCCESS And Tries < 4
+            If OpStatus <> SentinelKeysFunc.SP_SUCCESS Then
+                Trace.WriteLine("No Lorsalix dongle found")
+                SetBadDongle(Dongle)
+                Exit Sub
+            End If
+
+            If Not ReadDongleInteger(Dongle, SentinelKeysLicense.SP_BETA_NUM_RUNS_COUNTER, OpValue) Then Exit Sub
+            If OpValue < 999 Then
+                PELTAROLicenseInfo(Dongle).BetaRunsLeft = OpValue
+                oSentinelKey.SFNTCounterDecrement(CUShort(SentinelKeysLicense.SP_BETA_NUM_RUNS_COUNTER), 1UI)
+            Else
+                PELTAROLicenseInfo(Dongle).BetaRunsLeft = PELTAROUnlimitedBetaRuns
+            End If
+
+            ' The cut-off date reads "yyyy/mm/dd"; "0000/00/00" or a date that can't be made means none.
+            Array.Clear(ReadBytes, 0, ReadBytes.Length)
+            If oSentinelKey.SFNTReadString(CUShort(SentinelKeysLicense.SP_BETA_CUTOFF_DATE_STRING), ReadBytes, CUInt(ReadBytes.Length)) <> SentinelKeysFunc.SP_SUCCESS Then
+                Trace.WriteLine("Cant read Beta_CutoffDate")
+                SetBadDongle(Dongle)
+                Exit Sub
+            End If
+            Dim DateText As String = System.Text.Encoding.ASCII.GetString(ReadBytes, 0, Array.IndexOf(ReadBytes, CByte(0)))
+            PELTAROLicenseInfo(Dongle).BetaEndDate = PELTARONoBetaEndDate
+            If DateText <> "0000/00/00" Then
+                Try
+                    PELTAROLicenseInfo(Dongle).BetaEndDate = New DateTime(CInt(DateText.Substring(0, 4)), CInt(DateText.Substring(5, 2)), CInt(DateText.Substring(8, 2)))
+                Catch ex As Exception
+                End Try
+            End If
+
+            If Not ReadDongleInteger(Dongle, SentinelKeysLicense.SP_NETWORK_LIMIT_INTEGER, OpValue) Then Exit Sub
+            PELTAROLicenseInfo(Dongle).NetworkLimit = If(OpValue >= UnlimitedNetworksThreshold, CUInt(PELTAROUnlimitedNetworks), OpValue)
+            If Not ReadDongleInteger(Dongle, SentinelKeysLicense.SP_CLIENTS_INTEGER, OpValue) Then Exit Sub
+            PELTAROLicenseInfo(Dongle).ClientLimit = OpValue
+            If Not ReadDongleInteger(Dongle, SentinelKeysLicense.SP_SEATS_INTEGER, OpValue) Then Exit Sub
+            PELTAROLicenseInfo(Dongle).SeatsLimit = OpValue
+
+            ' Key products 0 to 7 are All, HomeGate, SchedulePlus, OPC, VirtualSwitch, the two
+            ' monitors and the wizard: one after None in TCISProtectedProduct.
+            If Not ReadDongleInteger(Dongle, SentinelKeysLicense.SP_PRODUCT_ID_INTEGER, OpValue) Then Exit Sub
+            PELTAROLicenseInfo(Dongle).Product = If(OpValue <= 7, CType(OpValue + 1, TCISProtectedProduct), TCISProtectedProduct.PELTAROProductNone)
+
+            If Not ReadDongleInteger(Dongle, SentinelKeysLicense.SP_PRODUCT_MODE_INTEGER, OpValue) Then Exit Sub
+            Select Case OpValue
+                Case 0 : PELTAROLicenseInfo(Dongle).OperatingMode = TCISOperatingMode.PELTAROModeNormal
+                Case 1 : PELTAROLicenseInfo(Dongle).OperatingMode = TCISOperatingMode.PELTAROModeBeta
+                Case 2 : PELTAROLicenseInfo(Dongle).OperatingMode = TCISOperatingMode.PELTAROModeInstaller
+                Case Else : PELTAROLicenseInfo(Dongle).OperatingMode = TCISOperatingMode.PELTAROModeNoLicense
+            End Select
+
+            If Not ReadDongleInteger(Dongle, SentinelKeysLicense.SP_KEY_VERSION_INTEGER, OpValue) Then Exit Sub
+            PELTAROLicenseInfo(Dongle).KeyVersion = OpValue
+        Next Dongle
+    End Sub
+
+    ''' <summary>
+    ''' Reads one integer feature of the key; on failure the slot is marked bad and False returned.
+    ''' </summary>
+    Private Function ReadDongleInteger(ByVal Dongle As Integer, ByVal Feature As UInteger, ByRef Value As UInteger) As Boolean
+        If oSentinelKey.SFNTReadInteger(CUShort(Feature), Value) = SentinelKeysFunc.SP_SUCCESS Then Return True
+        Trace.WriteLine("Cant read key feature " & Feature.ToString)
+        SetBadDongle(Dongle)
+        Return False
+    End Function
+
+    ''' <summary>
     ''' Counts months since January 2000 and wraps at 500. For example, March 2024 gives (24 * 12 +
     ''' 3) Mod 500 = 291.
     ''' </summary>

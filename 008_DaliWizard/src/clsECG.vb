@@ -11,6 +11,7 @@ Public Class clsECG
         RESULT_RESERVED = 4
         RESULT_MISSING = 5
         RESULT_COMMS_ERROR = 6
+        RESULT_NOVALID = 7 ' answered, but its data could not be read: the slot is left as it was
     End Enum
     ''' <summary>
     ''' Stays NOTFOUND until a query result is stored.

@@ -41,17 +41,17 @@ Partial Public Class frmMain
 
         ' Reserved, comms error and duplicate address show "-" for the device. Only the two error
         ' kinds set ErrorCondition, so reserved entries keep the normal colour.
-        If (ECGResult = RenleLio.clsECG.ResultEnum.RESULT_RESERVED) Or (ECGResult = RenleLio.clsECG.ResultEnum.RESULT_COMMS_ERROR) Or (ECGResult = RenleLio.clsECG.ResultEnum.RESULT_ERROR) Then  'Reserved or Duplicate Address
+        If (ECGResult = clsECG.ResultEnum.RESULT_RESERVED) Or (ECGResult = clsECG.ResultEnum.RESULT_COMMS_ERROR) Or (ECGResult = clsECG.ResultEnum.RESULT_ERROR) Then  'Reserved or Duplicate Address
 
             lvwItem.SubItems.Item(1).Text = "-"
 
-            If (ECGArray(bytAddress).QueryResult = RenleLio.clsECG.ResultEnum.RESULT_ERROR) Then
+            If (ECGArray(bytAddress).QueryResult = clsECG.ResultEnum.RESULT_ERROR) Then
                 'Duplicate Address Error
                 strStatus = LVG_STATUSTEXT_ERROR
                 GroupIndex = LVG_ERRORS
                 ErrorCondition = True
 
-            ElseIf (ECGArray(bytAddress).QueryResult = RenleLio.clsECG.ResultEnum.RESULT_COMMS_ERROR) Then
+            ElseIf (ECGArray(bytAddress).QueryResult = clsECG.ResultEnum.RESULT_COMMS_ERROR) Then
                 'Comms Error
                 strStatus = LVG_STATUSTEXT_COMMS_ERROR
                 GroupIndex = LVG_ERRORS
@@ -155,7 +155,7 @@ Partial Public Class frmMain
 
             End If
 
-            If (My.Settings.DisplayStyle = DisplayEnum.DS_DEVICETYPE) Then
+            If (My.Settings.DisplayStyle = DisplayEnum.DISPLAY_DEVICETYPE) Then
 
                 If (GroupIndex < lvwListView.Groups.Count) Then
                     ' The device type group index is the offset plus the type. Type 6 gives group
@@ -331,7 +331,7 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        If My.Settings.DisplayStyle = DisplayEnum.DS_DALIADDR Then
+        If My.Settings.DisplayStyle = DisplayEnum.DISPLAY_NONE Then
 
             For Each lvwItem In lvwScan.Items
                 ' Tag holds the address as a string, so it is compared as text.
@@ -934,6 +934,72 @@ Partial Public Class frmMain
         SetECG(bytAddress)
 
         Return ResponseType
+
+    End Function
+
+    ''' <summary>
+    ''' The enhanced twin of QueryData: queries one enhanced device through m_Cyvetia, stores what it
+    ''' reports in ECDArray and calls SetECD. Returns a clsECG.ResultEnum value: RESULT_FOUND for a
+    ''' device that answers; RESULT_NOTFOUND for none, or with SetMissing RESULT_MISSING, keeping the
+    ''' slot's data (RESULT_RESERVED for a reserved slot); RESULT_ERROR for colliding answers and
+    ''' RESULT_COMMS_ERROR for no reply, each after three tries; RESULT_NOVALID, leaving the slot
+    ''' untouched, when the device answers but its type can't be read.
+    ''' </summary>
+    Private Function QueryDataEnhanced(ByVal bytAddress As Byte, Optional ByVal SetMissing As Boolean = False) As Byte
+        Dim Slot As clsECG = ECDArray(bytAddress)
+        Dim Reply() As Byte = Nothing
+        Dim Result As Byte
+        Dim Retries As Integer
+        Dim bytHigh, bytLow As Byte
+
+        Do
+            Reply = m_Cyvetia.QueryBallastExtended(bytAddress, True)
+            ' A zero header is no reply; otherwise its low two bits are the status, as in QueryData.
+            If Reply(0) = 0 Then Result = clsECG.ResultEnum.RESULT_COMMS_ERROR Else Result = CByte(Reply(0) And 3)
+            If Result <> clsECG.ResultEnum.RESULT_ERROR And Result <> clsECG.ResultEnum.RESULT_COMMS_ERROR Then Exit Do
+            Retries += 1
+            System.Threading.Thread.Sleep(DALI_DELAY)
+        Loop While Retries < 3
+
+        If Result = clsECG.ResultEnum.RESULT_FOUND Then
+            Dim bytDeviceType As Byte = m_Cyvetia.QueryEnhancedDeviceType(bytAddress, True, Reply)
+            If (Reply(0) And 3) <> 1 Then Return clsECG.ResultEnum.RESULT_NOVALID
+            Slot.DeviceType = bytDeviceType
+            ' Fast scan reads the type, serial number, switches and slave type only.
+            If Not My.Settings.FastScan Then
+                Slot.Version = m_Cyvetia.QueryEnhancedVersionNumber(bytAddress, True, Reply)
+                Slot.Status = m_Cyvetia.QueryStatus(bytAddress)
+                Slot.Groups = MemberGroupsEnhanced(bytAddress)
+                ' The firmware version is stored as its high and low byte, as PrimeECDObject reads it.
+                m_Cyvetia.GetVersion(bytAddress, bytLow, bytHigh)
+                Slot.Firmware = bytHigh
+                Slot.Firmware2 = bytLow
+                Slot.VersionNumber = CShort(bytHigh) * 256 + bytLow
+                If m_ScanExtendedVersion Then Slot.ExtendedVersion = m_Cyvetia.GetVersionExtended(bytAddress)
+                If My.Settings.ScanECDGroups Then
+                    m_Cyvetia.SensorTargetsRead(bytAddress, 0, True, Slot.EnhancedGroups(0), Slot.EnhancedGroups(1), Slot.EnhancedGroups(2), Slot.EnhancedGroups(3))
+                End If
+            End If
+            If My.Settings.QuerySerialNum And Not SetMissing Then Slot.SerialNumber = m_Cyvetia.GetEnhancedSerialNumber(bytAddress)
+            Slot.SwitchCount = m_Cyvetia.QuerySwitchCount(bytAddress, True, Reply)
+            Slot.SlaveType = CByte(m_Cyvetia.QueryEnhancedSlaveType(bytAddress, Reply))
+        ElseIf Result = clsECG.ResultEnum.RESULT_NOTFOUND And Slot.QueryResult = clsECG.ResultEnum.RESULT_RESERVED Then
+            Result = clsECG.ResultEnum.RESULT_RESERVED
+        ElseIf Result = clsECG.ResultEnum.RESULT_NOTFOUND And SetMissing Then
+            Result = clsECG.ResultEnum.RESULT_MISSING
+        Else
+            ' Nothing usable answered: the slot holds no device.
+            Slot.DeviceType = &HFF
+            Slot.Version = &HFF
+            Slot.Status = &HFF
+            Slot.Groups = 0
+            Slot.SerialNumber = 0
+        End If
+        Slot.QueryResult = Result
+
+        SetECD(bytAddress)
+
+        Return Result
 
     End Function
 

@@ -283,7 +283,7 @@ Partial Public Class frmMain
     End Function
 
     Private Sub mnuEnhancedIdentifyOn_Click(sender As System.Object, e As System.EventArgs) Handles mnuEnhancedIdentifyOn.Click
-        My.Settings.IdentifyStyle = IdentifyEnum.ID_MAXMIN
+        My.Settings.IdentifyStyle = IdentifyEnum.IDENTIFY_MAXMIN
         ' The identify style is always set, but the checks change only when coming from None. A
         ' MinMax or MaxOff check already in place stays as it was.
         If mnuIdentifyNone.Checked Then
@@ -295,7 +295,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub mnuEnhancedIdentifyOff_Click(sender As System.Object, e As System.EventArgs) Handles mnuEnhancedIdentifyOff.Click
-        My.Settings.IdentifyStyle = IdentifyEnum.ID_NONE
+        My.Settings.IdentifyStyle = IdentifyEnum.IDENTIFY_NONE
         If Not mnuIdentifyNone.Checked Then
             mnuIdentifyMaxMin.Checked = False
             mnuIdentifyMaxOff.Checked = False
@@ -476,7 +476,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub mnuAEIdentifyOn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        My.Settings.IdentifyStyle = IdentifyEnum.ID_MAXMIN
+        My.Settings.IdentifyStyle = IdentifyEnum.IDENTIFY_MAXMIN
         If mnuIdentifyNone.Checked Then
             mnuIdentifyMaxMin.Checked = True
             mnuIdentifyNone.Checked = False
@@ -486,7 +486,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub mnuAEIdentifyOff_Click(sender As System.Object, e As System.EventArgs)
-        My.Settings.IdentifyStyle = IdentifyEnum.ID_NONE
+        My.Settings.IdentifyStyle = IdentifyEnum.IDENTIFY_NONE
         If Not mnuIdentifyNone.Checked Then
             mnuIdentifyMaxMin.Checked = False
             mnuIdentifyMaxOff.Checked = False
@@ -805,7 +805,7 @@ Partial Public Class frmMain
             ECDArray(bytAddress).QueryResult = clsECG.ResultEnum.RESULT_NOTFOUND
             Dim liGroup As RenleLio.ECG
             liGroup = m_DALILine.ECDList(bytAddress)
-            liGroup.QueryResult = RenleLio.QueryResult.RESULT_NOTFOUND
+            liGroup.QueryResult = clsECG.ResultEnum.RESULT_NOTFOUND
             RefreshBothEnhancedViews()
         End If
     End Sub

@@ -222,11 +222,11 @@ Partial Public Class frmMain
             ' Cached enhanced groups are used when the first one is nonzero. This needs an
             ' ECDArray entry for the address with at least four groups, otherwise the exception
             ' skips every write that follows.
-            If (ECDArray(bytAddress).EnhancedGroups.Item(0) > 0) Then
-                Target1 = ECDArray(bytAddress).EnhancedGroups.Item(0)
-                Target2 = ECDArray(bytAddress).EnhancedGroups.Item(1)
-                Target3 = ECDArray(bytAddress).EnhancedGroups.Item(2)
-                Target4 = ECDArray(bytAddress).EnhancedGroups.Item(3)
+            If (ECDArray(bytAddress).EnhancedGroups(0) > 0) Then
+                Target1 = ECDArray(bytAddress).EnhancedGroups(0)
+                Target2 = ECDArray(bytAddress).EnhancedGroups(1)
+                Target3 = ECDArray(bytAddress).EnhancedGroups(2)
+                Target4 = ECDArray(bytAddress).EnhancedGroups(3)
             Else
                 m_Cyvetia.SwitchSelectSet(bytAddress, True, 1)
                 m_Cyvetia.SensorTargetsRead(bytAddress, 0, True, Target1, Target2, Target3, Target4)

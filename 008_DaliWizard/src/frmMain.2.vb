@@ -46,9 +46,6 @@ Partial Public Class frmMain
     Private m_Dali As New DaliComm.Dali232
     Private m_CommPort As New RS232
 
-    Private m_IsModemFound = False
-    Private m_ModemPort = 0
-
 
     Private m_NetDali As New DrameDex.DaliSocket
     ''' <summary>

@@ -7,7 +7,16 @@ namespace RenleLio
         public enum DaliReturn
         {
             DaliOk, DaliData, DaliNo, DaliError,
-            SocketError
+            SocketError,
+            // The wizard's names for the same results
+            daliReply = DaliData, daliSendFailed = DaliNo, daliUncertain = DaliError, daliInvalidData = SocketError,
+            DALI_SUCCESS = DaliData
+        }
+
+        /// <summary>Address types of a DALI frame, as DaliSocket numbers them.</summary>
+        public enum CommsMode : byte
+        {
+            BROADCAST = 0, ADDRESS = 2, GEARSEND = 3
         }
 
         public enum SLAVE_TYPE
