@@ -1,5 +1,5 @@
 ''' <summary>
-''' The start-up screen: the program's name and version, shown over the wizard until a click or
+''' The start-up screen: the program's name, shown over the wizard until a click or
 ''' SPLASH_TIME ms have passed.
 ''' </summary>
 Public Class frmSplash
@@ -13,9 +13,9 @@ Public Class frmSplash
         lblTitle.Dock = DockStyle.Fill
         lblTitle.TextAlign = ContentAlignment.MiddleCenter
         lblTitle.Font = New Font(FontFamily.GenericSansSerif, 14.0!, FontStyle.Bold)
-        lblTitle.Text = "DALI Configuration Wizard" & vbCrLf & "Version " & My.Application.Info.Version.ToString
+        lblTitle.Text = "DALI Configuration Wizard"
         Controls.Add(lblTitle)
-        BackColor = Color.White
+        BackColor = Color.LightSteelBlue
         ClientSize = New Size(400, 160)
         FormBorderStyle = FormBorderStyle.FixedSingle
         ControlBox = False
