@@ -1,7 +1,10 @@
 // Stand-in for the DCBM line controller: its configuration (as the search reply shows it and the
-// configuration write sets it), its run/trace state and the status of its 128 groups.
+// configuration write sets it), its run/trace state, the status of its 128 groups, its two DALI
+// lines, and the frames of TCP 1001 with the reply layouts the suite's client parses.
 using System;
+using System.Collections.Generic;
 using System.Globalization;
+using System.Linq;
 using System.Net;
 using System.Text;
 
@@ -26,7 +29,13 @@ namespace LineController
         public byte Level = 20;             // building level + 20, as the programs send it
         public byte UdpFlags = 0, Delay = 50, NVDelay = 10;
 
-        /// <summary>On/off of the controller's groups 1-128 (1-64 loop A, 65-128 loop B).</summary>
+        /// <summary>Loop A and loop B.</summary>
+        public readonly DaliLine[] Lines = new DaliLine[2];
+
+        /// <summary>
+        /// On/off of the controller's groups 1-128 (1-64 loop A, 65-128 loop B) as the last group
+        /// command left it; a group whose DALI group (1-16 of its loop) has gear shows that gear.
+        /// </summary>
         readonly bool[] m_GroupOn = new bool[129];
 
         public Controller(string[] args)
@@ -52,6 +61,13 @@ namespace LineController
             IP = Address.GetAddressBytes();
             if (Mac == null)
                 Mac = "00DC0000" + IP[2].ToString("X2") + IP[3].ToString("X2");
+            for (int loop = 0; loop < Lines.Length; loop++)
+            {
+                DaliLine line = Lines[loop] = new DaliLine(ID * 10 + loop);
+                uint serial = (uint)(ID * 10000 + loop * 1000);
+                for (int a = 0; a < DevicesPerLoop + NewPerLoop; a++)
+                    line.Gear.Add(new ControlGear(a < DevicesPerLoop ? (byte)a : (byte)0xFF, serial + (uint)a + 1));
+            }
         }
 
         /// <summary>Handles one datagram on UDP 1235; returns the reply or null.</summary>
@@ -184,30 +200,151 @@ namespace LineController
 
         /// <summary>
         /// A group command: group 1-128, command 0x80 + type (0 DALI command, 1 arc level) and
-        /// its value. Other types (sequences, profiles …) are printed only.
+        /// its value, sent to the DALI group of its loop. Other types (sequences, profiles …) are
+        /// printed only.
         /// </summary>
         public void GroupCommand(int group, byte command, byte value)
         {
-            if (group < 1 || group > 128)
-                return;
             int type = command & 0x7F;
-            if (type == 0)
-                m_GroupOn[group] = value != 0 && value != 7;   // off, step down and off
-            else if (type == 1)
+            if (group < 1 || group > 128 || type > 1)
+                return;
+            int g = (group - 1) % 64;
+            if (g < 16)
+                Lines[(group - 1) / 64].Forward((byte)(0x80 + 2 * g + (type == 0 ? 1 : 0)), value);
+            if (type == 1 && value != 0xFF)
                 m_GroupOn[group] = value != 0;
-            Console.WriteLine("group {0} {1}", group, m_GroupOn[group] ? "on" : "off");
+            else if (type == 0 && value == 0)
+                m_GroupOn[group] = false;
+            else if (type == 0 && (value == 5 || value == 6 || value == 8 || (value >= 16 && value < 32)))
+                m_GroupOn[group] = true;
+            Console.WriteLine("group {0} {1}", group, GroupOn(group) ? "on" : "off");
+        }
+
+        bool GroupOn(int group)
+        {
+            int g = (group - 1) % 64;
+            List<ControlGear> members = Lines[(group - 1) / 64].Gear.Where(x => g < 16 && (x.Groups & 1 << g) != 0).ToList();
+            return members.Count > 0 ? members.Any(x => x.Level != 0) : m_GroupOn[group];
         }
 
         /// <summary>16 groups of a bank (1-8): status (0x80 enabled, 0x01 on) and timer, 4 hex each.</summary>
-        public string GroupStatus(int bank)
+        string GroupStatus(int bank)
         {
             StringBuilder b = new StringBuilder();
             for (int g = (bank - 1) * 16 + 1; g <= bank * 16; g++)
             {
-                int status = g > 128 ? 0 : m_GroupOn[g] ? 0x81 : 0x80;
+                int status = g < 1 || g > 128 ? 0 : GroupOn(g) ? 0x81 : 0x80;
                 b.Append(status.ToString("X2")).Append("00");
             }
             return b.ToString();
+        }
+
+        /// <summary>The gear of point/ballast p (0-based): loop p / 64, short address p % 64.</summary>
+        ControlGear GearOf(int p)
+        {
+            return p >= 0 && p < 128 ? Lines[p / 64].GearAt(p % 64) : null;
+        }
+
+        /// <summary>
+        /// One request frame of TCP 1001 ("$" ctrl(3) cmd(3) len(3) payload "00*"); returns the
+        /// one reply, its payload from offset 10.
+        /// </summary>
+        public byte[] HandleFrame(string frame)
+        {
+            string cmd = frame.Length >= 10 ? frame.Substring(4, 3) : "";
+            string p = frame.Length > 10 ? frame.Substring(10) : "";
+            int bank;
+            int.TryParse(p.Length >= 3 ? p.Substring(0, 3) : "", out bank);
+            StringBuilder b = new StringBuilder();
+            lock (this)
+            {
+                switch (cmd)
+                {
+                    case "130":
+                        return Reply(cmd, DaliFrame(p), frame);
+                    case "126":
+                        b.Append(bank.ToString("000")).Append("00").Append(GroupStatus(bank));
+                        break;
+                    case "044":     // points: comms (00 answers, 01 none), status, level
+                        b.Append(bank.ToString("000")).Append("00");
+                        for (int i = (bank - 1) * 16; i < bank * 16; i++)
+                        {
+                            ControlGear g = GearOf(i);
+                            b.Append(g == null ? "0100FF" : "00" + g.Status.ToString("X2") + g.Level.ToString("X2"));
+                        }
+                        break;
+                    case "042":     // lamp hours, 5 hex each
+                        b.Append(bank.ToString("000")).Append("00");
+                        for (int i = (bank - 1) * 16; i < bank * 16; i++)
+                        {
+                            ControlGear g = GearOf(i);
+                            b.Append((g == null ? 0 : g.LampHours).ToString("X5"));
+                        }
+                        break;
+                    case "008":     // clock from offset 12: year month day hour minute second, standard, flags
+                        b.Append("00").Append(DateTime.Now.ToString("yyMMddHHmmss")).Append("0000");
+                        break;
+                    case "001":
+                        if (p.StartsWith("002"))      // version: software from 17, ROM from 36
+                            b.Append("002    ").Append(("v" + Version).PadRight(19)).Append("ROM v1.00");
+                        else
+                            SystemCommand(p);
+                        break;
+                    case "047":     // backup / restore the settings of ballast 1-128
+                    case "048":
+                        ControlGear gear = GearOf(bank - 1);
+                        if (gear != null && cmd == "047")
+                        {
+                            ControlGear copy = new ControlGear(0xFF, 0);
+                            copy.CopySettings(gear);
+                            Lines[(bank - 1) / 64].Backups[gear.ShortAddress] = copy;
+                        }
+                        else if (gear != null && Lines[(bank - 1) / 64].Backups.ContainsKey(gear.ShortAddress))
+                            gear.CopySettings(Lines[(bank - 1) / 64].Backups[gear.ShortAddress]);
+                        break;
+                }
+            }
+            return Reply(cmd, b.ToString(), frame);
+        }
+
+        /// <summary>
+        /// The DALI bus frame: loop(1) type(2 hex, 83 answer expected, A3 none) address(2)
+        /// command(2) XOR(2) repeat(1). The reply holds header, data, spare at 13-15: 0x51 data,
+        /// 0x50 done, 0x52 no device answered, 0x53 collision (or a bad checksum, data 1).
+        /// </summary>
+        string DaliFrame(string p)
+        {
+            if (p.Length < 10)
+                return "";
+            int loop = p[0] - '0';
+            byte type = HexByte(p, 1), address = HexByte(p, 3), command = HexByte(p, 5);
+            byte header = 0x52, data = 0;
+            if (HexByte(p, 7) != (type ^ address ^ command))
+            {
+                header = 0x53;
+                data = 1;
+            }
+            else if (loop >= 0 && loop < Lines.Length)
+            {
+                List<byte> answers = Lines[loop].Forward(address, command);
+                if ((type & 0x20) != 0)
+                    header = 0x50;
+                else if (answers.Distinct().Count() > 1)
+                    header = 0x53;
+                else if (answers.Count > 0)
+                {
+                    header = 0x51;
+                    data = answers[0];
+                }
+            }
+            return p.Substring(0, 1) + "00" + (char)header + (char)data + (char)0;
+        }
+
+        byte[] Reply(string cmd, string body, string request)
+        {
+            string r = "$" + ID.ToString("000") + cmd + body.Length.ToString("000") + body + "00*";
+            Console.WriteLine("TCP {0} -> {1}", request, cmd == "130" ? BitConverter.ToString(r.Skip(13).Take(3).Select(c => (byte)c).ToArray()) : r);
+            return r.Select(c => (byte)c).ToArray();
         }
     }
 }

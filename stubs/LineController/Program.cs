@@ -5,6 +5,7 @@
 //   mono LineController.exe --ip 127.0.0.2 --id 1 --devices 4
 // Every datagram and frame it receives is printed, so a run can be read.
 using System;
+using System.IO;
 using System.Net;
 using System.Net.Sockets;
 using System.Text;
@@ -16,6 +17,7 @@ namespace LineController
     {
         public const int UdpPort = 1235;
         public const int TracePort = 1234;
+        public const int TcpPort = 1001;
 
         public static int Main(string[] args)
         {
@@ -40,8 +42,24 @@ namespace LineController
             Listen(Bind(own, TracePort), null, controller);
             Listen(Bind(IPAddress.Broadcast, TracePort), null, controller);
 
-            Console.WriteLine("LineController {0} ID {1} listening on {0}:{2} and 255.255.255.255:{2}, trace {3}",
-                own, controller.ID, UdpPort, TracePort);
+            TcpListener tcp = new TcpListener(own, TcpPort);
+            tcp.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, true);
+            tcp.Start();
+            Thread accept = new Thread(() =>
+            {
+                while (true)
+                {
+                    TcpClient client = tcp.AcceptTcpClient();
+                    Thread t = new Thread(() => Serve(client, controller));
+                    t.IsBackground = true;
+                    t.Start();
+                }
+            });
+            accept.IsBackground = true;
+            accept.Start();
+
+            Console.WriteLine("LineController {0} ID {1} listening on {0}:{2} and 255.255.255.255:{2}, trace {3}, TCP {4}",
+                own, controller.ID, UdpPort, TracePort, TcpPort);
             Thread.Sleep(Timeout.Infinite);
             return 0;
         }
@@ -53,6 +71,44 @@ namespace LineController
             s.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.Broadcast, true);
             s.Bind(new IPEndPoint(address, port));
             return s;
+        }
+
+        /// <summary>
+        /// One TCP client: each frame from "$" to "*" gets one reply, written at once (the client
+        /// reads it with one Read). NUL padding between frames is skipped.
+        /// </summary>
+        static void Serve(TcpClient client, Controller controller)
+        {
+            client.NoDelay = true;
+            NetworkStream stream = client.GetStream();
+            StringBuilder frame = null;
+            byte[] buffer = new byte[1024];
+            int n;
+            try
+            {
+                while ((n = stream.Read(buffer, 0, buffer.Length)) > 0)
+                {
+                    for (int i = 0; i < n; i++)
+                    {
+                        char c = (char)buffer[i];
+                        if (c == '$')
+                            frame = new StringBuilder();
+                        if (frame == null)
+                            continue;
+                        frame.Append(c);
+                        if (c == '*')
+                        {
+                            byte[] reply = controller.HandleFrame(frame.ToString());
+                            stream.Write(reply, 0, reply.Length);
+                            frame = null;
+                        }
+                    }
+                }
+            }
+            catch (IOException)
+            {
+            }
+            client.Close();
         }
 
         /// <summary>

@@ -1,0 +1,71 @@
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
+using DALI.Tests.Support;
+using DrameDex;
+using Xunit;
+
+namespace DALI.Tests
+{
+    /// <summary>The suite's own line controller clients against the stand-in (tests/run's namespace).</summary>
+    public class LineControllerJobsTests
+    {
+        static DaliSocket Open(LineControllerStub stub)
+        {
+            DaliSocket socket = new DaliSocket();
+            socket.IPAddress = stub.Address;
+            socket.Loop = 0;
+            Assert.True(socket.Open());
+            return socket;
+        }
+
+        [Fact]
+        public void ADaliQueryThroughDaliSocketGetsTheGearsAnswer()
+        {
+            using (LineControllerStub stub = new LineControllerStub(devices: 2))
+            {
+                DaliSocket socket = Open(stub);
+                byte[] reply;
+                Assert.Equal(1u, socket.DaliSend(DaliSocket.AT_BALLAST, 1, true, 100, out reply));
+                Assert.Equal(0x50, reply[0]);                                   // done, no answer expected
+
+                socket.DaliSend(DaliSocket.AT_BALLAST, 1, false, DaliSocket.CMD_QUERY_ACTUAL_LEVEL, out reply);
+                Assert.Equal(new byte[] { 0x51, 100 }, new[] { reply[0], reply[1] });
+
+                socket.DaliSend(DaliSocket.AT_BALLAST, 9, false, DaliSocket.CMD_QUERY_BALLAST, out reply);
+                Assert.Equal(0x52, reply[0]);                                   // nobody at 9
+                socket.Close();
+            }
+        }
+
+        [Fact]
+        public void AGroupCommandChangesTheGroupStatusThatReadGroupsReturns()
+        {
+            using (LineControllerStub stub = new LineControllerStub())
+            {
+                DaliSocket socket = Open(stub);
+                byte[] reply;
+                socket.DaliSend(DaliSocket.AT_BALLAST, 1, false, DaliSocket.CMD_ADD_TO_GROUP2, out reply);
+
+                using (UdpClient udp = new UdpClient())
+                {
+                    // group GA03 (DALI group 2 of loop A) off, as 003 sends it
+                    byte[] off = Encoding.ASCII.GetBytes("$001015007003800000*");
+                    udp.Send(off, off.Length, new IPEndPoint(IPAddress.Parse(stub.Address), 1235));
+                    Assert.True(stub.WaitFor("group 3 off"));
+                }
+                GroupInfo[] groups;
+                Assert.True(socket.ReadGroups(1, out groups));
+                Assert.True(groups[2].Enabled);
+                Assert.False(groups[2].IsOn);
+                socket.DaliSend(DaliSocket.AT_BALLAST, 1, false, DaliSocket.CMD_QUERY_ACTUAL_LEVEL, out reply);
+                Assert.Equal(0, reply[1]);
+
+                socket.DaliSend(DaliSocket.AT_GROUP, 2, false, DaliSocket.CMD_RECALL_MAX, out reply);
+                Assert.True(socket.ReadGroups(1, out groups));
+                Assert.True(groups[2].IsOn);
+                socket.Close();
+            }
+        }
+    }
+}
