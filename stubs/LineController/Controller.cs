@@ -61,12 +61,15 @@ namespace LineController
             IP = Address.GetAddressBytes();
             if (Mac == null)
                 Mac = "00DC0000" + IP[2].ToString("X2") + IP[3].ToString("X2");
+            string[] kinds = Enhanced.Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries);
             for (int loop = 0; loop < Lines.Length; loop++)
             {
                 DaliLine line = Lines[loop] = new DaliLine(ID * 10 + loop);
                 uint serial = (uint)(ID * 10000 + loop * 1000);
                 for (int a = 0; a < DevicesPerLoop + NewPerLoop; a++)
                     line.Gear.Add(new ControlGear(a < DevicesPerLoop ? (byte)a : (byte)0xFF, serial + (uint)a + 1));
+                for (int i = 0; i < kinds.Length; i++)
+                    line.Enhanced.Add(new EnhancedDevice(kinds[i].Trim(), (byte)i, serial + 501 + (uint)i));
             }
         }
 

@@ -3,6 +3,7 @@ using System.Net.Sockets;
 using System.Text;
 using DALI.Tests.Support;
 using DrameDex;
+using RenleLio;
 using Xunit;
 
 namespace DALI.Tests
@@ -65,6 +66,31 @@ namespace DALI.Tests
                 Assert.True(socket.ReadGroups(1, out groups));
                 Assert.True(groups[2].IsOn);
                 socket.Close();
+            }
+        }
+
+        [Fact]
+        public void AnEnhancedDeviceReadReturnsWhatWasWritten()
+        {
+            using (LineControllerStub stub = new LineControllerStub("127.0.0.2", 1, 1, "--enhanced", "switch,pe"))
+            {
+                Comms comms = new Comms();
+                Assert.True(comms.Connect(stub.Address));
+                comms.DALILine = 0;
+                byte[] reply;
+                Assert.Equal(DeviceCode.DALI_CYVETIA_SWITCH, comms.QueryEnhancedDeviceType(0, true, out reply));
+                Assert.Equal(DeviceCode.DALI_CYVETIA_PE, comms.QueryEnhancedDeviceType(1, true, out reply));
+                Assert.Equal(10502u, comms.GetEnhancedSerialNumber(1));
+
+                comms.SwitchActionWrite(0, true, 2, 3, 0x44);
+                Assert.Equal(0x44, comms.SwitchActionRead(0, true, 2, 3));
+                Assert.Equal(0, comms.SwitchActionRead(0, true, 1, 3));
+
+                float lux;
+                comms.SensorPELuxTargetWrite(1, 2, 1000, 500f);
+                comms.SensorPELuxTargeRead(1, 2, 1000, out lux);
+                Assert.InRange(lux, 499f, 501f);
+                comms.Disconnect();
             }
         }
     }
