@@ -105,8 +105,10 @@ namespace LineController
                     }
                 }
             }
-            catch (IOException)
+            catch (Exception ex)
             {
+                if (!(ex is IOException))
+                    Console.WriteLine("TCP client dropped: " + ex.Message);
             }
             client.Close();
         }
@@ -131,7 +133,15 @@ namespace LineController
                         Console.WriteLine("TRACE {0} {1}", sender, msg);
                         continue;
                     }
-                    string reply = controller.HandleDatagram(msg, sender);
+                    string reply = null;
+                    try
+                    {
+                        reply = controller.HandleDatagram(msg, sender);
+                    }
+                    catch (Exception ex)        // a malformed datagram is printed, not fatal
+                    {
+                        Console.WriteLine("  not understood: " + ex.Message);
+                    }
                     if (reply == null)
                         continue;
                     // A broadcast sent inside the loopback namespace arrives from 0.0.0.0: the
