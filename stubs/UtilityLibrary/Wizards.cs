@@ -80,8 +80,8 @@ namespace UtilityLibrary.Wizards
             var buttons = new Panel { Size = new Size(700, 47), Dock = DockStyle.Bottom };
             buttons.Controls.Add(new Label { Dock = DockStyle.Top, Height = 2, BorderStyle = BorderStyle.Fixed3D });
             AddButton(buttons, m_Help, "butHelp", "&Help", 8, AnchorStyles.Left, (s, e) => Help?.Invoke(this, EventArgs.Empty));
-            AddButton(buttons, m_Back, "butBack", "< &Back", 358, AnchorStyles.Right, (s, e) => Move(-1, Back));
-            AddButton(buttons, m_Next, "butNext", "&Next >", 436, AnchorStyles.Right, (s, e) => Move(1, Next));
+            AddButton(buttons, m_Back, "butBack", "< &Back", 358, AnchorStyles.Right, (s, e) => Step(-1, Back));
+            AddButton(buttons, m_Next, "butNext", "&Next >", 436, AnchorStyles.Right, (s, e) => Step(1, Next));
             AddButton(buttons, m_Finish, "butFinish", "&Finish", 524, AnchorStyles.Right,
                 (s, e) => Finish?.Invoke(this, new EventNextArgs(CurrentPage)));
             AddButton(buttons, m_Cancel, "butCancel", "Cancel", 612, AnchorStyles.Right, (s, e) => OnCancel());
@@ -140,7 +140,7 @@ namespace UtilityLibrary.Wizards
             if (CurrentPage == page) PageIndex = m_PageIndex;
         }
 
-        private void Move(int step, EventHandler<EventNextArgs> handler)
+        private void Step(int step, EventHandler<EventNextArgs> handler)
         {
             int target = m_PageIndex + step;
             if (target < 0 || target >= m_Pages.Count) return;
