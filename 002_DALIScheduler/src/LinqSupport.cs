@@ -1,10 +1,13 @@
 using System;
 using System.Collections;
+using System.IO;
 using System.Linq;
+using System.Linq.Dynamic.Core;
+using Dali.Common;
 
 namespace DALIScheduler
 {
-    internal class LinqSupport
+    public class LinqSupport
     {
 
         #region Connection
@@ -76,6 +79,26 @@ namespace DALIScheduler
             return ipAddress.Trim();
         }
 
+        /// <summary>The controllers that match, in the order of a Dynamic LINQ order string such as "SiteID,BuildingLevel descending".</summary>
+        public System.Collections.Generic.List<Dali.Data.ControllerInfo> GetControllersResult(int SiteID, int nLevel, string sAddress, int nController, string sLine, string sOrderBy)
+        {
+            if (m_ConnectionString == string.Empty)
+                return null;
+            return Controllers(new Dali.Data.DALIBuildings(m_ConnectionString), SiteID, nLevel, sAddress, nController, sLine).OrderBy(sOrderBy).ToList();
+        }
+
+        static IQueryable<Dali.Data.ControllerInfo> Controllers(Dali.Data.DALIBuildings db, int SiteID, int nLevel, string sAddress, int nController, string sLine)
+        {
+            return
+                from p in db.ControllerInfo
+                where SiteID == -1 || SiteID == p.SiteId
+                where nLevel == -1 || nLevel == p.BuildingLevel
+                where sAddress.Length == 0 || sAddress == p.Address
+                where nController <= 0 || nController == p.ControllerId
+                where sLine.Length == 0 || sLine == p.LineA || sLine == p.LineB
+                select p;
+        }
+
         public System.Collections.Generic.List<Dali.Data.ControllerInfo> GetControllersResult(int SiteID, int nLevel, string sAddress, int nController, string sLine)
         {
             System.Collections.Generic.List<Dali.Data.ControllerInfo> result;
@@ -87,12 +110,7 @@ namespace DALIScheduler
 
             // Result is a collection of ControllerInfo
             var q =
-                from p in db.ControllerInfo
-                where SiteID == -1 || SiteID == p.SiteId
-                where nLevel == -1 || nLevel == p.BuildingLevel
-                where sAddress.Length == 0 || sAddress == p.Address
-                where nController <= 0 || nController == p.ControllerId
-                where sLine.Length == 0 || sLine == p.LineA || sLine == p.LineB
+                from p in Controllers(db, SiteID, nLevel, sAddress, nController, sLine)
                 orderby p.ControllerId
                 orderby p.BuildingLevel
                 select p;
@@ -314,6 +332,26 @@ namespace DALIScheduler
 
         }
 
+        /// <summary>The groups that match, in the order of a Dynamic LINQ order string such as "SiteID,ControllerID".</summary>
+        public System.Collections.Generic.List<Dali.Data.GroupLevels> GetGroupsResult(int SiteID, int nLevel, string sAddress, int nController, string sGroup, string sOrderBy)
+        {
+            if (m_ConnectionString == string.Empty)
+                return null;
+            return Groups(new Dali.Data.DALIBuildings(m_ConnectionString), SiteID, nLevel, sAddress, nController, sGroup).OrderBy(sOrderBy).ToList();
+        }
+
+        static IQueryable<Dali.Data.GroupLevels> Groups(Dali.Data.DALIBuildings db, int SiteID, int nLevel, string sAddress, int nController, string sGroup)
+        {
+            return
+                from p in db.GroupLevels
+                where SiteID == -1 || SiteID == p.SiteID
+                where nLevel == -1 || nLevel == p.BuildingLevel
+                where sAddress.Length == 0 || sAddress == p.Address
+                where nController <= 0 || nController == p.ControllerID
+                where sGroup.Length == 0 || sGroup == p.Description
+                select p;
+        }
+
         public System.Collections.Generic.List<Dali.Data.GroupLevels> GetGroupsResult(int SiteID, int nLevel, string sAddress, int nController, string sGroup)
         {
             System.Collections.Generic.List<Dali.Data.GroupLevels> result;
@@ -323,12 +361,7 @@ namespace DALIScheduler
 
             // Result is a collection of GroupLevels
             var q =
-                (from p in db.GroupLevels
-                where SiteID == -1 || SiteID == p.SiteID
-                where nLevel == -1 || nLevel == p.BuildingLevel
-                where sAddress.Length == 0 || sAddress == p.Address
-                where nController <= 0 || nController == p.ControllerID
-                where sGroup.Length == 0 || sGroup == p.Description
+                (from p in Groups(db, SiteID, nLevel, sAddress, nController, sGroup)
                 orderby p.Description
                 select p);     
 
@@ -341,6 +374,12 @@ namespace DALIScheduler
         #region Custom Zone
         public System.Collections.Generic.List<Dali.Data.CustomZone> GetCustomZones()
         {
+            return GetCustomZones(-1);
+        }
+
+        /// <summary>The custom zones of a site (-1: of every site).</summary>
+        public System.Collections.Generic.List<Dali.Data.CustomZone> GetCustomZones(int SiteID)
+        {
             if (m_ConnectionString == string.Empty)
                 return null;
             Dali.Data.DALIBuildings db = new Dali.Data.DALIBuildings(m_ConnectionString);
@@ -349,6 +388,7 @@ namespace DALIScheduler
             // null.
             var q =
                 from p in db.CustomZone
+                where SiteID == -1 || SiteID == p.SiteID
                 orderby p.Name
                 select p;
 
@@ -384,6 +424,128 @@ namespace DALIScheduler
                 return;
             Dali.Data.DALIBuildings db = new Dali.Data.DALIBuildings(m_ConnectionString);
             db.Timer.InsertOnSubmit(Info);
+            db.SubmitChanges();
+        }
+
+        public void InsertTimer(Dali.Data.Timer Info)
+        {
+            InsertTimers(Info);
+        }
+
+        #endregion
+
+        #region Sequences and holidays
+
+        public void InsertSequence(Dali.Data.Sequence Info)
+        {
+            Insert(Info);
+        }
+
+        public void InsertHolidays(Dali.Data.Holiday Info)
+        {
+            Insert(Info);
+        }
+
+        void Insert<T>(T Info) where T : class
+        {
+            if (m_ConnectionString == string.Empty)
+                return;
+            Dali.Data.DALIBuildings db = new Dali.Data.DALIBuildings(m_ConnectionString);
+            db.GetTable<T>().InsertOnSubmit(Info);
+            db.SubmitChanges();
+        }
+
+        #endregion
+
+        #region Graphics
+
+        // The layout (graphics path) of a site, level, controller, group or custom zone. With
+        // bEdit false the path is for opening: one relative to the data folder is made full.
+
+        public string GetGraphicsSite(int SiteID, bool bEdit)
+        {
+            return GetGraphics(SiteID, -1, -1, -1, -1, bEdit);
+        }
+
+        public string GetGraphicsLevel(int SiteID, int nLevel, bool bEdit)
+        {
+            return GetGraphics(SiteID, nLevel, -1, -1, -1, bEdit);
+        }
+
+        public string GetGraphicsController(int SiteID, int nController, bool bEdit)
+        {
+            return GetGraphics(SiteID, -1, nController, -1, -1, bEdit);
+        }
+
+        public string GetControllerGraphics(int SiteID, int nController)
+        {
+            return GetGraphicsController(SiteID, nController, false);
+        }
+
+        public string GetGraphicsGroups(int SiteID, int nController, int nGroup, bool bEdit)
+        {
+            return GetGraphics(SiteID, -1, nController, nGroup, -1, bEdit);
+        }
+
+        public string GetGraphicsCustomZone(int nID, bool bEdit)
+        {
+            return GetGraphics(-1, -1, -1, -1, nID, bEdit);
+        }
+
+        public void SetGraphicsSite(int SiteID, string sGraphics)
+        {
+            SetGraphics(SiteID, -1, -1, -1, -1, sGraphics);
+        }
+
+        public void SetGraphicsLevel(int SiteID, int nLevel, string sGraphics)
+        {
+            SetGraphics(SiteID, nLevel, -1, -1, -1, sGraphics);
+        }
+
+        public void SetGraphicsController(int SiteID, int nController, string sGraphics)
+        {
+            SetGraphics(SiteID, -1, nController, -1, -1, sGraphics);
+        }
+
+        public void SetGraphicsGroups(int SiteID, int nController, int nGroup, string sGraphics)
+        {
+            SetGraphics(SiteID, -1, nController, nGroup, -1, sGraphics);
+        }
+
+        public void SetGraphicsCustomZone(int nID, string sGraphics)
+        {
+            SetGraphics(-1, -1, -1, -1, nID, sGraphics);
+        }
+
+        static Dali.Data.Graphics FindGraphics(Dali.Data.DALIBuildings db, int SiteID, int nLevel, int nController, int nGroup, int nZone)
+        {
+            return db.Graphics.FirstOrDefault(g => g.SiteID == SiteID && g.BuildingLevel == nLevel
+                && g.ControllerID == nController && g.GroupID == nGroup && g.CustomZoneID == nZone);
+        }
+
+        string GetGraphics(int SiteID, int nLevel, int nController, int nGroup, int nZone, bool bEdit)
+        {
+            if (m_ConnectionString == string.Empty)
+                return string.Empty;
+            Dali.Data.Graphics graphics = FindGraphics(new Dali.Data.DALIBuildings(m_ConnectionString), SiteID, nLevel, nController, nGroup, nZone);
+            string sPath = graphics == null || graphics.Path == null ? string.Empty : graphics.Path.Trim();
+            if (!bEdit && sPath.Length > 0 && !sPath.Contains("://") && !Path.IsPathRooted(sPath))
+                sPath = Path.Combine(DaliHelper.GetAccessDbFolder(), sPath);
+            return sPath;
+        }
+
+        void SetGraphics(int SiteID, int nLevel, int nController, int nGroup, int nZone, string sGraphics)
+        {
+            if (m_ConnectionString == string.Empty)
+                return;
+            Dali.Data.DALIBuildings db = new Dali.Data.DALIBuildings(m_ConnectionString);
+            Dali.Data.Graphics graphics = FindGraphics(db, SiteID, nLevel, nController, nGroup, nZone);
+            if (graphics == null)
+            {
+                graphics = new Dali.Data.Graphics { SiteID = SiteID, BuildingLevel = nLevel, ControllerID = nController, GroupID = nGroup, CustomZoneID = nZone };
+                db.Graphics.InsertOnSubmit(graphics);
+            }
+            graphics.Path = sGraphics;
             db.SubmitChanges();
         }
 

@@ -11,11 +11,8 @@ namespace SqlServerStandIn
     {
         const RegexOptions Options = RegexOptions.IgnoreCase | RegexOptions.CultureInvariant;
         static readonly Regex Identity = new Regex(@"\bint\s+IDENTITY\s*\(\s*1\s*,\s*1\s*\)\s+(NOT\s+NULL\s+)?PRIMARY\s+KEY", Options);
-        static readonly Regex ScopeIdentity = new Regex(@"\s*\bSELECT\s+CONVERT\s*\(\s*Int\s*,\s*SCOPE_IDENTITY\s*\(\s*\)\s*\)", Options);
         static readonly Regex Max = new Regex(@"\(\s*max\s*\)", Options);
-        static readonly Regex Len = new Regex(@"\bLEN\s*\(", Options);
         static readonly Regex Bracket = new Regex(@"\[([^\]]*)\]");
-        const char NextStatement = '\u0001';
         static readonly Regex Top = new Regex(@"^(\s*SELECT\s+(DISTINCT\s+)?)TOP\s*\(\s*(\d+)\s*\)", Options);
 
         /// <summary>The SQLite statements of a T-SQL batch, in order.</summary>
@@ -51,24 +48,19 @@ namespace SqlServerStandIn
         static string Code(string sql)
         {
             sql = Identity.Replace(sql, "INTEGER PRIMARY KEY AUTOINCREMENT");
-            sql = ScopeIdentity.Replace(sql, NextStatement + "SELECT CAST(last_insert_rowid() AS INT)");
             sql = Max.Replace(sql, "");
-            sql = Len.Replace(sql, "length(");
             return Bracket.Replace(sql, "\"$1\"");
         }
 
-        /// <summary>Adds the statements of one piece (SCOPE_IDENTITY's SELECT starts a new one); SELECT TOP (n) becomes LIMIT n.</summary>
-        static void AddStatement(List<string> statements, string sql)
+        /// <summary>Adds a statement unless it is empty; SELECT TOP (n) becomes LIMIT n.</summary>
+        static void AddStatement(List<string> statements, string statement)
         {
-            foreach (string part in sql.Split(NextStatement))
-            {
-                string statement = part.Trim();
-                Match top = Top.Match(statement);
-                if (top.Success)
-                    statement = statement.Substring(top.Length).Insert(0, top.Groups[1].Value) + " LIMIT " + top.Groups[3].Value;
-                if (statement.Length > 0)
-                    statements.Add(statement);
-            }
+            statement = statement.Trim();
+            Match top = Top.Match(statement);
+            if (top.Success)
+                statement = top.Groups[1].Value + statement.Substring(top.Length) + " LIMIT " + top.Groups[3].Value;
+            if (statement.Length > 0)
+                statements.Add(statement);
         }
     }
 }
