@@ -1,4 +1,3 @@
-using Dali.Manager;
 using System.Data.SqlClient;
 using Dali.Data;
 

@@ -1,5 +1,4 @@
 using System;
-using Dali.Manager;
 using System.Data.SqlClient;
 using Dali.Data;
 

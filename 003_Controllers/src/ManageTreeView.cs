@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using Dali.Data;
-using Dali.Classes;
 
 namespace Controllers
 {

@@ -22,7 +22,7 @@ namespace DALI.Tests.Support
         {
             m_Server = new TdsServer(m_File, 0);
             m_Server.Start();
-            ConnectionString = "Data Source=127.0.0.1," + m_Server.Port + ";Initial Catalog=DALIBuildings;User ID=sa;Password=dali";
+            ConnectionString = "Data Source=127.0.0.1," + m_Server.Port + ";Initial Catalog=DALIBuildings;User ID=sa;Password=dali;Connect Timeout=5";
             SetConnectionString(ConnectionString);
         }
 
