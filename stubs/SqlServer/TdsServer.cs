@@ -97,18 +97,27 @@ namespace SqlServerStandIn
                 while ((message = ReadMessage(out type)) != null)
                 {
                     TokenWriter reply = new TokenWriter();
-                    if (type == PreLogin)
-                        PreLoginReply(reply);
-                    else if (type == Login)
-                        LoginReply(reply, message);
-                    else if (type == Batch)
-                        BatchReply(reply, message);
-                    else if (type == Rpc)
-                        RpcReply(reply, message);
-                    else if (type == TransactionManager)
-                        TransactionReply(reply, message);
-                    else if (type == Attention)
-                        reply.Done(0xFD, DoneAttention, 0, 0);
+                    try
+                    {
+                        if (type == PreLogin)
+                            PreLoginReply(reply);
+                        else if (type == Login)
+                            LoginReply(reply, message);
+                        else if (type == Batch)
+                            BatchReply(reply, message);
+                        else if (type == Rpc)
+                            RpcReply(reply, message);
+                        else if (type == TransactionManager)
+                            TransactionReply(reply, message);
+                        else if (type == Attention)
+                            reply.Done(0xFD, DoneAttention, 0, 0);
+                    }
+                    catch (NotSupportedException e)
+                    {
+                        reply = new TokenWriter();
+                        reply.Error(50000, e.Message);
+                        reply.Done(0xFD, DoneError, 0, 0);
+                    }
                     Send(reply.ToArray());
                 }
             }
