@@ -1,0 +1,115 @@
+using System;
+using System.Threading;
+using System.Windows.Forms;
+using BMDALI_Manager;
+using DALI.Tests.Support;
+using Xunit;
+
+namespace DALI.Tests.BMDALIManager
+{
+    /// <summary>frmMain as Main shows it, against the line controller stand-in on UDP 1235.</summary>
+    public class SearchAndUpdateTests
+    {
+        static frmMain Start()
+        {
+            frmMain form = new frmMain();
+            form.Show();
+            return form;
+        }
+
+        static void WaitForRows(frmMain form, int count)
+        {
+            Assert.True(ManagerForm.WaitFor(() => form.List().Items.Count >= count, 5000), "no reply listed");
+        }
+
+        static string[] Cells(ListViewItem item, params int[] columns)
+        {
+            return Array.ConvertAll(columns, c => item.SubItems[c].Text);
+        }
+
+        [Fact]
+        public void SearchListsTheController()
+        {
+            using (new LineControllerStub("127.0.0.2", 5))
+            using (frmMain form = Start())
+            {
+                form.Get<MenuItem>("mnuSearchAll").PerformClick();
+                WaitForRows(form, 1);
+
+                Assert.Single(form.List().Items);
+                Assert.Equal(new[] { "127.000.000.002", "5", "DCBM stand-in", "Run" }, Cells(form.List().Items[0], 4, 8, 9, 2));
+            }
+        }
+
+        [Fact]
+        public void UpdateWritesTheEditedSettingsThatTheNextSearchShows()
+        {
+            using (LineControllerStub controller = new LineControllerStub("127.0.0.2", 5))
+            using (frmMain form = Start())
+            {
+                form.Get<MenuItem>("mnuSearchAll").PerformClick();
+                WaitForRows(form, 1);
+
+                // The Edit button opens the panel; its buttons act only while it shows.
+                form.Call("toolBar_ButtonClick", form.Get<ToolBar>("toolBar"), new ToolBarButtonClickEventArgs(form.Get<ToolBarButton>("tbbMaintenance")));
+                ListView list = form.List();
+                list.Items[0].Selected = true;
+                list.Items[0].Focused = true;
+                form.Call("lvModules_Click", list, EventArgs.Empty);
+                Assert.Equal("5", form.Get<TextBox>("txtPanelID").Text);
+
+                form.Get<TextBox>("txtPanelID").Text = "6";
+                form.Get<TextBox>("txtDescription").Text = "Hall North";
+                form.Get<TextBox>("txtLocation").Text = "Floor 2";
+                form.Get<NumericUpDown>("nudLevel").Value = 40;
+                form.Get<ComboBox>("cboTrace").SelectedIndex = 1;
+                form.Get<RadioButton>("optStop").Checked = true;
+                form.Get<NumericUpDown>("numDelay").Value = 60;
+                form.Get<TextBox>("txtGateway4").Text = "9";
+                form.Get<Button>("cmdUpdate").PerformClick();
+                Assert.True(controller.WaitFor("configuration written"), controller.Output);
+
+                // The listener closes 4 s after the last datagram; the next search binds afresh.
+                Thread poll = form.Get<Thread>("m_PollThread");
+                ManagerForm.WaitFor(() => !poll.IsAlive, 6000);
+
+                form.Get<MenuItem>("mnuSearchAll").PerformClick();
+                WaitForRows(form, 1);
+
+                Assert.Equal(new[] { "6", "Hall North", "Floor 2", "40", "ON", "Stop", "3C", "000.000.000.009" },
+                    Cells(form.List().Items[0], 8, 9, 10, 11, 14, 2, 18, 16));
+            }
+        }
+
+        [Fact]
+        public void TargetAddressSearchAsksEachAddressOfTheRange()
+        {
+            using (new LineControllerStub("127.0.0.3", 9))
+            using (frmMain form = Start())
+            {
+                EventHandler answer = null;
+                answer = (s, e) =>
+                {
+                    foreach (Form open in Application.OpenForms)
+                    {
+                        dlgSearchRange dlg = open as dlgSearchRange;
+                        if (dlg != null)
+                        {
+                            Application.Idle -= answer;
+                            dlg.Base = "127.0.0";
+                            dlg.Start = 2;
+                            dlg.End = 3;
+                            dlg.DialogResult = DialogResult.OK;
+                            return;
+                        }
+                    }
+                };
+                Application.Idle += answer;
+                form.Get<MenuItem>("mnuSearchAddress").PerformClick();
+                WaitForRows(form, 1);
+
+                Assert.Equal(new[] { "127.000.000.003", "9" }, Cells(form.List().Items[0], 4, 8));
+            }
+        }
+    }
+}
