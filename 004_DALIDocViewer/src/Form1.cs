@@ -16,6 +16,7 @@ using System.Net.NetworkInformation;
 using System.Text;
 using System.Security;
 using System.Security.Cryptography.X509Certificates;
+using DALIMaps;
 
 namespace DALIDocViewer
 {
@@ -641,6 +642,8 @@ namespace DALIDocViewer
             {
                 loadedImage.Dispose();
                 thumbnail.Dispose();
+                loadedImage = null;
+                thumbnail = null;
             }
             try 
             {
@@ -715,7 +718,7 @@ namespace DALIDocViewer
         private void Form1_Paint(object sender, System.Windows.Forms.PaintEventArgs e)
         {
             System.Drawing.Graphics g = e.Graphics;
-            if (hScreen != null)
+            if (thumbnail != null)
             {
                 g.DrawImage(thumbnail,0,0);
             }
@@ -830,9 +833,26 @@ namespace DALIDocViewer
         }
         private void LaunchDALI(string DbName)
         {
+            string sDALIPath = System.IO.Path.GetDirectoryName(Application.ExecutablePath) + "\\BM2697.exe";
+            try
+            {
+                Process.Start(sDALIPath,DbName);
+            }
+            catch
+            {
+                MessageBox.Show(this,"Unable to open '"+sDALIPath+"'.","Start Application",MessageBoxButtons.OK,MessageBoxIcon.Exclamation);
+            }
         }
         private void Launch(string DbName)
         {
+            try
+            {
+                Process.Start(DbName);
+            }
+            catch
+            {
+                MessageBox.Show(this,"Unable to open '"+DbName+"'.","Start Application",MessageBoxButtons.OK,MessageBoxIcon.Warning);
+            }
         }
         private bool LookForInvisibleButtons(Point ptMouse)
         {
