@@ -16,7 +16,8 @@ namespace RenleLio
             DOUBLE_SLAVE,
             ROTARY_SLAVE,
             AUDIO_SPEAKER,
-            DISABLED
+            DISABLED,
+            NOT_PRESENT
         }
      
 
@@ -894,7 +895,7 @@ namespace RenleLio
             enhancedSet(DTR2, bAddress, DeviceFamily, bTarget4, bExtended);
         }
 
-        public void SensorTargetsRead(byte bAddress, byte Profile, bool bExtended, out byte bTarget1, out byte bTarget2, out byte bTarget3, out byte bTarget4)
+        public void SensorTargetsRead(byte bAddress, byte Profile, bool bExtended, ref byte bTarget1, ref byte bTarget2, ref byte bTarget3, ref byte bTarget4)
         {
             byte DTR2 = 228;
             DTR2 += Profile;

@@ -1,6 +1,6 @@
 namespace SensorEdit
 {
-    partial class dlgDC200
+    partial class dlgSwitch
     {
         /// <summary>
         /// Required designer variable.
@@ -277,6 +277,7 @@ namespace SensorEdit
             this.cbSelectSwitch.Name = "cbSelectSwitch";
             this.cbSelectSwitch.Size = new System.Drawing.Size(121, 21);
             this.cbSelectSwitch.TabIndex = 36;
+            this.cbSelectSwitch.SelectedIndexChanged += new System.EventHandler(this.cbSelectSwitch_SelectedIndexChanged);
             // 
             // dlgDC200
             // 

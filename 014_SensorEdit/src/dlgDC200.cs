@@ -4,7 +4,7 @@ using System.Threading;
 
 namespace SensorEdit
 {
-    public partial class dlgDC200 : Form
+    public partial class dlgSwitch : Form
     {
         byte m_Address;
         /// <summary>
@@ -73,6 +73,77 @@ namespace SensorEdit
             get { return m_VersionNumber; }
         }
 
+        /// <summary>
+        /// The slave type of a two-switch device, handed to the profile controls (it picks the
+        /// types switch 1 offers). SensorMain reads it back when the dialog closes.
+        /// </summary>
+        public byte SlaveType
+        {
+            set
+            {
+                m_SlaveType = value;
+                switchProfile1.SlaveType = value;
+                switchProfile2.SlaveType = value;
+                switchProfile3.SlaveType = value;
+                switchProfile4.SlaveType = value;
+            }
+            get { return m_SlaveType; }
+        }
+        byte m_SlaveType = 255;
+
+        /// <summary>Switches of the device: 4 for a four-switch module, 2 for a master with a slave.</summary>
+        public int SwitchCount { get; set; }
+
+        public uint SerialNumber { get; set; }
+
+        /// <summary>One switch: the single-switch layout, no switch selection.</summary>
+        public void UseSingleSwitch()
+        {
+            SetDeviceType(SwitchControl.CyvetiaDeviceType.SingleSwitch);
+            cbSelectSwitch.Visible = false;
+        }
+
+        /// <summary>
+        /// Several switches: the four-switch module's layout (with sensor inputs) or a master's;
+        /// cbSelectSwitch offers the device's switches, starting with switch 1.
+        /// </summary>
+        public void UseMultiSwitch()
+        {
+            SetDeviceType(SwitchCount == RenleLio.ECG.DC0402_SWITCH_COUNT ? SwitchControl.CyvetiaDeviceType.DC0402 : SwitchControl.CyvetiaDeviceType.Master);
+            while (cbSelectSwitch.Items.Count > Math.Max(SwitchCount, 1))
+                cbSelectSwitch.Items.RemoveAt(cbSelectSwitch.Items.Count - 1);
+            cbSelectSwitch.DropDownStyle = ComboBoxStyle.DropDownList;
+            cbSelectSwitch.Visible = true;
+            cbSelectSwitch.SelectedIndex = 0;
+        }
+
+        private void SetDeviceType(SwitchControl.CyvetiaDeviceType type)
+        {
+            switchProfile1.DeviceType = type;
+            switchProfile2.DeviceType = type;
+            switchProfile3.DeviceType = type;
+            switchProfile4.DeviceType = type;
+        }
+
+        /// <summary>
+        /// Points the four profile tabs at the chosen switch (the switch SwitchSelectSet names
+        /// before each device access) with the types that switch offers; when connected, its
+        /// configuration is read from the device.
+        /// </summary>
+        private void cbSelectSwitch_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            foreach (SwitchControl profile in new[] { switchProfile1, switchProfile2, switchProfile3, switchProfile4 })
+            {
+                profile.SwitchNo = (byte)cbSelectSwitch.SelectedIndex;
+                profile.DeviceType = profile.DeviceType;
+                profile.PrimeDefaultSwitchType();
+                profile.UpdateDisplayOptions();
+                profile.PopulateDefaultActions();
+            }
+            if (m_Cyvetia != null && m_Cyvetia.IsConnected())
+                cmdDeviceRead_Click(sender, e);
+        }
+
         private void SetCyvetia()
         {
             switchProfile1.Cyvetia = m_Cyvetia;
@@ -96,7 +167,7 @@ namespace SensorEdit
             SetAllClean();
         }
 
-        public dlgDC200()
+        public dlgSwitch()
         {
             InitializeComponent();
             cmdOK.Enabled = true;
@@ -117,10 +188,10 @@ namespace SensorEdit
         {
             UIHelper ui = new UIHelper();
 
-            SensorEdit.RenleLio.CyvetiaSwitchECD ecg;
-            SensorEdit.RenleLio.CyvetiaSwitchProfile profile;
-            SensorEdit.RenleLio.CyvetiaSwitchTiming swTiming;
-            SensorEdit.RenleLio.CyvetiaUserSequence swSeq;
+            RenleLio.CyvetiaSwitchECD ecg;
+            RenleLio.CyvetiaSwitchProfile profile;
+            RenleLio.CyvetiaSwitchTiming swTiming;
+            RenleLio.CyvetiaUserSequence swSeq;
             bool tocreate = true;
             byte switchID;
 
@@ -156,7 +227,7 @@ namespace SensorEdit
             {
                 // If the lookup throws, including when DALILine is null, a new CyvetiaSwitchECD
                 // is used instead.
-                ecg = (SensorEdit.RenleLio.CyvetiaSwitchECD)m_DALILine.GetECGs(switchID, tocreate);
+                ecg = (RenleLio.CyvetiaSwitchECD)m_DALILine.GetECGs(switchID, tocreate);
             }
             catch (Exception ee)
             {
@@ -317,10 +388,10 @@ namespace SensorEdit
         {
             UIHelper ui = new UIHelper();
 
-            SensorEdit.RenleLio.CyvetiaSwitchECD ecg;
-            SensorEdit.RenleLio.CyvetiaSwitchProfile profile;
-            SensorEdit.RenleLio.CyvetiaSwitchTiming swTiming;
-            SensorEdit.RenleLio.CyvetiaUserSequence swSeq;
+            RenleLio.CyvetiaSwitchECD ecg;
+            RenleLio.CyvetiaSwitchProfile profile;
+            RenleLio.CyvetiaSwitchTiming swTiming;
+            RenleLio.CyvetiaUserSequence swSeq;
             bool tocreate = true;
             byte switchID;
             byte st0_1, st0_2, st0_3, st0_4;
@@ -352,7 +423,7 @@ namespace SensorEdit
             // one in the file. 
             try
             {
-                ecg = (SensorEdit.RenleLio.CyvetiaSwitchECD)m_DALILine.GetECGs(switchID, tocreate);
+                ecg = (RenleLio.CyvetiaSwitchECD)m_DALILine.GetECGs(switchID, tocreate);
             }
             catch (Exception ee)
             {
@@ -986,8 +1057,8 @@ namespace SensorEdit
         /// </summary>
         private void mnuSwitchDupTargets_Click(object sender, EventArgs e)
         {
-            SensorEdit.RenleLio.CyvetiaSwitchProfile profile;
-            SensorEdit.RenleLio.CyvetiaSwitchECD ecg;
+            RenleLio.CyvetiaSwitchProfile profile;
+            RenleLio.CyvetiaSwitchECD ecg;
             bool tocreate = true;
             byte st0_1, st0_2, st0_3, st0_4;
             byte switchID;
@@ -999,7 +1070,7 @@ namespace SensorEdit
             // one in the file.
             try
             {
-                ecg = (SensorEdit.RenleLio.CyvetiaSwitchECD)m_DALILine.GetECGs(switchID, tocreate);
+                ecg = (RenleLio.CyvetiaSwitchECD)m_DALILine.GetECGs(switchID, tocreate);
             }
             catch (Exception ee)
             {
@@ -1044,8 +1115,8 @@ namespace SensorEdit
         {
             UIHelper ui = new UIHelper();
 
-            SensorEdit.RenleLio.CyvetiaSwitchECD ecg;
-            SensorEdit.RenleLio.CyvetiaSwitchProfile profile;
+            RenleLio.CyvetiaSwitchECD ecg;
+            RenleLio.CyvetiaSwitchProfile profile;
             bool tocreate = true;
             byte switchID;
             byte functionType, advancedFunction, ledBrightness, ledMode;
@@ -1057,7 +1128,7 @@ namespace SensorEdit
             // one in the file.
             try
             {
-                ecg = (SensorEdit.RenleLio.CyvetiaSwitchECD)m_DALILine.GetECGs(switchID, tocreate);
+                ecg = (RenleLio.CyvetiaSwitchECD)m_DALILine.GetECGs(switchID, tocreate);
             }
             catch (Exception ee)
             {
