@@ -446,6 +446,16 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
+    ''' The maximum level box's menu: each item's Tag is the arc level of its percentage, stored as
+    ''' the maximum level of the devices configured.
+    ''' </summary>
+    Private Sub mnuPercent_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuPercent1.Click, mnuPercent2.Click, mnuPercent3.Click, mnuPercent4.Click, mnuPercent5.Click, mnuPercent6.Click, mnuPercent7.Click, mnuPercent8.Click, mnuPercent9.Click, mnuPercent10.Click
+        Dim bytLevel As Byte = CByte(DirectCast(sender, ToolStripMenuItem).Tag)
+        EnableLevelBox(txtMaxLevel, True, bytLevel, "Previous")
+        StoreConfiguration(CByte(txtMaxLevel.Tag), bytLevel, False)
+    End Sub
+
+    ''' <summary>
     ''' Same flow as txtSettings_Click, but through frmFade. The tooltip holds the fade rate code,
     ''' and the box's Tag is the command passed to StoreConfiguration.
     ''' </summary>
