@@ -33,6 +33,30 @@ cmdClose.Click
         End If
     End Sub
 
+    ''' <summary>The value a query read, or an empty box when the device didn't answer.</summary>
+    Private Shared Function AnswerText(ByVal Result As Comms.DaliReturn, ByVal Data As Byte) As String
+        If Result = Comms.DaliReturn.DaliData Then Return Data.ToString
+        Return ""
+    End Function
+
+    Private Sub cmdRead_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
+            cmdRead.Click
+        Dim Data As Byte
+        If Not IsNothing(_socket) Then
+            Dim Result As Comms.DaliReturn = _socket.QueryEnhancedDTR(_addr, Data)
+            txtCurrentValue.Text = AnswerText(Result, Data)
+        End If
+    End Sub
+
+    Private Sub cmdReadAdvancedValue_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
+            cmdReadAdvancedValue.Click
+        Dim Data As Byte
+        If Not IsNothing(_socket) Then
+            Dim Result As Comms.DaliReturn = _socket.QueryAdvancedValue(_addr, Data)
+            txtAdvanceValue.Text = AnswerText(Result, Data)
+        End If
+    End Sub
+
     Private Sub cmdReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
      cmdReset.Click
         If Not IsNothing(_socket) Then

@@ -718,10 +718,11 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Opens the sensor editor for the one selected row in lvwConfigEnhanced. The page object is
-    ''' created and given the shared comms and line data before the selection check.
+    ''' Opens the sensor editor for the one selected row in lvwConfigEnhanced, or in the list given.
+    ''' The page object is created and given the shared comms and line data before the selection
+    ''' check.
     ''' </summary>
-    Private Sub EnhancedProperties()
+    Private Sub EnhancedProperties(Optional ByVal lvwList As ListView = Nothing)
         Dim bytAddress As Byte
         Dim bytDeviceType As Byte
         Dim SensorPage As New SensorEdit.SensorMain
@@ -730,13 +731,14 @@ Partial Public Class frmMain
         SensorPage.DALILine = Me.m_DALILine
 
         'Check for one device selected
-        If lvwConfigEnhanced.SelectedItems.Count <> 1 Then
+        If lvwList Is Nothing Then lvwList = lvwConfigEnhanced
+        If lvwList.SelectedItems.Count <> 1 Then
             Beep()
             Exit Sub
         End If
 
         ' The row Tag holds the short address, which indexes ECDArray directly.
-        bytAddress = lvwConfigEnhanced.FocusedItem.Tag
+        bytAddress = lvwList.FocusedItem.Tag
         SensorPage.ShortAddress = bytAddress
         bytDeviceType = ECDArray(bytAddress).DeviceType
         Console.WriteLine("Selected " & bytAddress.ToString & " " & bytDeviceType.ToString)

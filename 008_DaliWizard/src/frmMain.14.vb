@@ -178,7 +178,7 @@ Partial Public Class frmMain
         Me.DaliWizard.PageIndex = 6
     End Sub
 
-    Private Sub butReplaceEnhanced_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub butReplaceEnhanced_Click(sender As System.Object, e As System.EventArgs) Handles butReplaceEnhanced.Click
         VerifyEnhancedView()
     End Sub
 
@@ -198,11 +198,11 @@ Partial Public Class frmMain
         RefreshListViewEnhanced()
     End Sub
 
-    Private Sub lvwDevicesEnhanced_DoubleClick(sender As Object, e As System.EventArgs)
-        EnhancedProperties()
+    Private Sub lvwDevicesEnhanced_DoubleClick(sender As Object, e As System.EventArgs) Handles lvwDevicesEnhanced.DoubleClick
+        EnhancedProperties(lvwDevicesEnhanced)
     End Sub
 
-    Private Sub lvwDevicesEnhanced_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs)
+    Private Sub lvwDevicesEnhanced_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles lvwDevicesEnhanced.KeyUp
         ' Only arrow keys trigger identify, so stepping through the list identifies each device in
         ' turn.
         If e.KeyCode = Keys.Down Or e.KeyCode = Keys.Up Then

@@ -84,7 +84,7 @@ Partial Public Class frmMain
         End Try
 
         Try
-            SetDisplayStyleEnhanced(CType(My.Settings.IdentifyStyleEnhanced, DisplayEnum))
+            SetDisplayStyleEnhanced(CType(My.Settings.DisplayStyleEnhanced, DisplayEnum))
             ' The check box shows the inverse of the stored ShowWelcome setting.
             wizWelcome.DontShow = Not My.Settings.ShowWelcome
             If Not My.Settings.ShowWelcome Then
@@ -173,7 +173,7 @@ Partial Public Class frmMain
         End If
         End
     End Sub
-    Private Sub wizWelcome_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub wizWelcome_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles wizWelcome.Leave
         Try
             My.Settings.ShowWelcome = Not (wizWelcome.DontShow)
         Catch ex As Exception

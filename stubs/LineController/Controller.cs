@@ -68,11 +68,13 @@ namespace LineController
                 uint serial = (uint)(ID * 10000 + loop * 1000);
                 for (int a = 0; a < DevicesPerLoop + NewPerLoop; a++)
                     line.Gear.Add(new ControlGear(a < DevicesPerLoop ? (byte)a : (byte)0xFF, serial + (uint)a + 1));
-                for (int i = 0; i < kinds.Length; i++)      // "new-pir": one without a short address
-                {
+                for (int i = 0; i < kinds.Length; i++)      // "new-pir": one without a short address,
+                {                                           // "pressed-pir": one whose button was pressed
                     string kind = kinds[i].Trim();
                     byte address = kind.StartsWith("new-") ? (byte)0xFF : (byte)i;
-                    line.Enhanced.Add(new EnhancedDevice(kind.Replace("new-", ""), address, serial + 501 + (uint)i));
+                    EnhancedDevice device = new EnhancedDevice(kind.Replace("new-", "").Replace("pressed-", ""), address, serial + 501 + (uint)i);
+                    device.Pressed = kind.StartsWith("pressed-");
+                    line.Enhanced.Add(device);
                 }
             }
         }

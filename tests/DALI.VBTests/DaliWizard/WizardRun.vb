@@ -176,10 +176,20 @@ Friend NotInheritable Class WizardRun
                    CType(f.Controls.Find("nudEndAddress", True)(0), NumericUpDown).Value = 3
                    CType(f.Controls.Find("butOK", True)(0), Button).PerformClick()
                End Sub)
+        ' The Analyze page reports the devices found.
+        If start.Name = "butScan" Then Answer(DialogResult.OK)
         Click(start)
-        WaitFor(Function() m_Answers.Count = 0)
+        WaitFor(Function() m_Answers.Count = 0, 20000)
         WaitFor(Function() Not Timer("tmrConfig").Enabled AndAlso Not Timer("tmrScan").Enabled, 20000)
     End Sub
+
+    ''' <summary>The wizard's settings (My.Settings), as its user configuration holds them.</summary>
+    Public Shared ReadOnly Property Settings As System.Configuration.ApplicationSettingsBase
+        Get
+            Return CType(GetType(DaliWizard.frmMain).Assembly.GetType("DaliWizard.My.MySettings") _
+                .GetProperty("Default").GetValue(Nothing), System.Configuration.ApplicationSettingsBase)
+        End Get
+    End Property
 
     ''' <summary>One of frmMain's timers (scan, select poll …), which no control shows.</summary>
     Public Function Timer(ByVal name As String) As System.Windows.Forms.Timer
