@@ -15,6 +15,7 @@ namespace LineController
         public IPAddress Address = IPAddress.Parse("127.0.0.2");
         public int ID = 1;
         public int DevicesPerLoop = 4;
+        public byte GearType = 6;           // the control gear's device type (6 LED, 1 emergency …)
         public int NewPerLoop = 0;
         public string Enhanced = "switch,sensor";
         public int Alarms = 0;
@@ -48,6 +49,7 @@ namespace LineController
                     case "--ip": Address = IPAddress.Parse(v); break;
                     case "--id": ID = int.Parse(v); break;
                     case "--devices": DevicesPerLoop = int.Parse(v); break;
+                    case "--type": GearType = byte.Parse(v); break;
                     case "--new": NewPerLoop = int.Parse(v); break;
                     case "--enhanced": Enhanced = v; break;
                     case "--alarms": Alarms = int.Parse(v); break;
@@ -67,7 +69,7 @@ namespace LineController
                 DaliLine line = Lines[loop] = new DaliLine(ID * 10 + loop);
                 uint serial = (uint)(ID * 10000 + loop * 1000);
                 for (int a = 0; a < DevicesPerLoop + NewPerLoop; a++)
-                    line.Gear.Add(new ControlGear(a < DevicesPerLoop ? (byte)a : (byte)0xFF, serial + (uint)a + 1));
+                    line.Gear.Add(new ControlGear(a < DevicesPerLoop ? (byte)a : (byte)0xFF, serial + (uint)a + 1) { DeviceType = GearType });
                 for (int i = 0; i < kinds.Length; i++)      // "new-pir": one without a short address,
                 {                                           // "pressed-pir": one whose button was pressed
                     string kind = kinds[i].Trim();

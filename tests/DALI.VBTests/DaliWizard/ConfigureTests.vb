@@ -1,4 +1,5 @@
 Imports System.Linq
+Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 
 ''' <summary>
@@ -8,19 +9,14 @@ Imports System.Windows.Forms
 Public Class ConfigureTests
     Private Const PAGE_CONFIGURE As Integer = 5
 
-    Private Shared Function Configure() As WizardRun
-        Dim run As New WizardRun()
-        Try
-            run.Connect()
-            run.GoToPage(PAGE_CONFIGURE)
-            run.Scan(run.Find(Of Button)("butConfigRefresh"))
-            Assert.Equal(4, run.Find(Of ListView)("lvwConfig").Items.Count)
-            run.Answered.Clear()
-        Catch
-            run.Dispose()
-            Throw
-        End Try
-        Return run
+    ''' <param name="more">further options of the stand-in</param>
+    Private Shared Function Configure(Optional ByVal more As String = "") As WizardRun
+        Return WizardRun.Ready("switch", Sub(run)
+                                             run.Connect()
+                                             run.GoToPage(PAGE_CONFIGURE)
+                                             run.Scan(run.Find(Of Button)("butConfigRefresh"))
+                                             Assert.Equal(4, run.Find(Of ListView)("lvwConfig").Items.Count)
+                                         End Sub, more)
     End Function
 
     Private Shared Sub ShowTab(ByVal run As WizardRun, ByVal tab As String)
@@ -261,6 +257,31 @@ Public Class ConfigureTests
             Assert.True(frames.IndexOf("A3C305", at) > at)
             Assert.True(frames.IndexOf("A3C5A0", at) > at)
             Assert.True(frames.IndexOf("8305DD", at) > at)
+        End Using
+    End Sub
+    <Fact>
+    Public Sub ExtendedTabQueriesTheDeviceTypesValuesAndSendsItsCommands()
+        ' Emergency lighting (device type 1) has extended queries and commands.
+        Using run As WizardRun = Configure("--type 1")
+            Dim rows As ListView = run.Find(Of ListView)("lvwExtended")
+            ShowTab(run, "tpExtended")
+            WizardRun.ClickItem(run.Find(Of ListView)("lvwConfig"), 1)
+            Dim query As ComboBox = run.Find(Of ComboBox)("cboExtendedQuery")
+            Assert.Equal("GENERAL", query.Text)
+            Dim before As Integer = run.Output.Length
+            WizardRun.Click(run.Find(Of Button)("butExtendedQuery"))
+            ' Queries 241, 243-249 and the extended version, each after ENABLE DEVICE TYPE 1.
+            Assert.Equal(9, rows.Items.Count)
+            Assert.Equal(9, Regex.Matches(run.Output.Substring(before), "A3C101\S*\* -> [^\n]*\n[^\n]*(83|A3)03F").Count)
+            Assert.Equal("Extended Version Number", rows.Items(8).Text)
+            Assert.Equal("Battery Charge", rows.Items(0).Text)
+            Assert.Equal("Empty (0)", rows.Items(0).SubItems(1).Text)
+
+            Dim command As ComboBox = run.Find(Of ComboBox)("cboExtendedCmd")
+            command.SelectedIndex = 1
+            WizardRun.Click(run.Find(Of Button)("butExtendedCmd"))
+            ' ENABLE DEVICE TYPE 1, then command 224 to device 1, sent twice.
+            Assert.Matches("A3C101\S*\* -> [^\n]*\n[^\n]*8303E0[0-9A-F]{2}1", run.Output)
         End Using
     End Sub
 End Class

@@ -14,20 +14,14 @@ Public Class EnhancedTests
 
     ''' <param name="kinds">the stand-in's enhanced devices at addresses 0, 1 … (the fewer, the faster the scan)</param>
     Friend Shared Function Enhanced(ByVal kinds As String) As WizardRun
-        Dim run As New WizardRun(kinds)
-        Try
-            run.Connect()
-            run.GoToPage(PAGE_ANALYZE)
-            run.Find(Of TabControl)("tabAnalyze").SelectedIndex = 1
-            run.Scan(run.Find(Of Button)("butScan"))
-            run.GoToPage(PAGE_ENHANCED)
-            Assert.Equal(kinds.Split(","c).Length, Devices(run).Items.Count)
-            run.Answered.Clear()
-        Catch
-            run.Dispose()
-            Throw
-        End Try
-        Return run
+        Return WizardRun.Ready(kinds, Sub(run)
+                                          run.Connect()
+                                          run.GoToPage(PAGE_ANALYZE)
+                                          run.Find(Of TabControl)("tabAnalyze").SelectedIndex = 1
+                                          run.Scan(run.Find(Of Button)("butScan"))
+                                          run.GoToPage(PAGE_ENHANCED)
+                                          Assert.Equal(kinds.Split(","c).Length, Devices(run).Items.Count)
+                                      End Sub)
     End Function
 
     Private Shared Function Devices(ByVal run As WizardRun) As ListView

@@ -26,9 +26,10 @@ Friend NotInheritable Class WizardRun
     Public ReadOnly Answered As New List(Of String)()
 
     ''' <param name="enhanced">the stand-in's enhanced devices at addresses 0, 1 …</param>
-    Public Sub New(Optional ByVal enhanced As String = "switch,sensor,pe,pir")
+    ''' <param name="more">further options of the stand-in (--type 1 …)</param>
+    Public Sub New(Optional ByVal enhanced As String = "switch,sensor,pe,pir", Optional ByVal more As String = "")
         Dim exe As String = Path.Combine(Path.GetDirectoryName(GetType(WizardRun).Assembly.Location), "LineController.exe")
-        Dim psi As New ProcessStartInfo("mono", """" & exe & """ --ip 127.0.0.2 --id 1 --devices 4 --enhanced " & enhanced)
+        Dim psi As New ProcessStartInfo("mono", """" & exe & """ --ip 127.0.0.2 --id 1 --devices 4 --enhanced " & enhanced & " " & more)
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
         m_Line = New Process With {.StartInfo = psi}
@@ -47,6 +48,19 @@ Friend NotInheritable Class WizardRun
         Application.DoEvents()
         Wizard = Find(Of WizardForm)("DaliWizard")
     End Sub
+
+    ''' <summary>A run brought to where a test starts by the steps (connect, scan …); disposed if they fail.</summary>
+    Public Shared Function Ready(ByVal enhanced As String, ByVal steps As Action(Of WizardRun), Optional ByVal more As String = "") As WizardRun
+        Dim run As New WizardRun(enhanced, more)
+        Try
+            steps(run)
+            run.Answered.Clear()
+        Catch
+            run.Dispose()
+            Throw
+        End Try
+        Return run
+    End Function
 
     ''' <summary>Everything the stand-in printed so far: every frame it got and its answer.</summary>
     Public ReadOnly Property Output As String
