@@ -284,4 +284,29 @@ Public Class ConfigureTests
             Assert.Matches("A3C101\S*\* -> [^\n]*\n[^\n]*8303E0[0-9A-F]{2}1", run.Output)
         End Using
     End Sub
+    <Fact>
+    Public Sub ASettingReachesTheGroupsMembersOnlyAndNoDeviceWhenNoneIsSelected()
+        Using run As WizardRun = Configure()
+            Dim target As ComboBox = run.Find(Of ComboBox)("cboAddrType")
+            Dim max As TextBox = run.Find(Of TextBox)("txtMaxLevel")
+            ShowTab(run, "tpGroups")
+            WizardRun.ClickItem(run.Find(Of ListView)("lvwConfig"), 3)
+            Toggle(run.Find(Of CheckBox)("chkGrp1"))
+            ShowTab(run, "tpSettings")
+            Settings(run, 0)
+            target.SelectedIndex = 3                                    ' group 2
+            max.ContextMenuStrip.Items("mnuPercent2").PerformClick()    ' 75%
+            Assert.Equal("254 1 0 7", Settings(run, 2))
+            Assert.Equal("244 1 0 7", Settings(run, 3))
+
+            ' Selected devices, none selected: the store is refused with a message.
+            run.Find(Of ListView)("lvwConfig").SelectedItems.Clear()
+            target.SelectedIndex = 1
+            Dim frames As Integer = Regex.Matches(run.Output, "TCP ").Count
+            run.Answer(DialogResult.OK)
+            max.ContextMenuStrip.Items("mnuPercent1").PerformClick()
+            Assert.True(run.AllAnswered())
+            Assert.Equal(frames, Regex.Matches(run.Output, "TCP ").Count)
+        End Using
+    End Sub
 End Class
