@@ -19,7 +19,7 @@ namespace SensorEdit
         readonly byte m_DeviceType;
         readonly SensorControl[] m_Pir = new SensorControl[PROFILES];
         readonly PeControl[] m_Pe = new PeControl[PROFILES];
-        readonly Button cmdRead = new Button(), cmdSync = new Button();
+        readonly Button cmdRead = new Button(), cmdSync = new Button(), cmdOK = new Button();
         readonly Label txtSource = new Label();
         byte m_Address;
         int m_VersionNumber;
@@ -30,15 +30,13 @@ namespace SensorEdit
             m_DeviceType = deviceType;
             Text = title;
             TabControl tabs = new TabControl();
-            int width = (hasPir ? 660 : 0) + (hasPe ? 392 : 0);
-            tabs.SetBounds(0, 0, width + 8, 372);
+            Size part = Size.Empty;
             for (byte p = 0; p < PROFILES; p++)
             {
                 TabPage page = new TabPage("Profile " + (p + 1));
                 if (hasPe)
                 {
                     m_Pe[p] = new PeControl();
-                    m_Pe[p].Location = new Point(hasPir ? 660 : 0, 0);
                     m_Pe[p].Profile = p;
                     m_Pe[p].ShowTargets = !hasPir;
                     page.Controls.Add(m_Pe[p]);
@@ -49,21 +47,29 @@ namespace SensorEdit
                     m_Pir[p].Profile = p;
                     m_Pir[p].LuxControl = m_Pe[p];
                     page.Controls.Add(m_Pir[p]);
+                    if (hasPe)
+                        m_Pe[p].Left = m_Pir[p].Right;
                 }
+                // The controls come scaled to the screen's font; the tabs take their size.
+                foreach (Control c in page.Controls)
+                    part = new Size(Math.Max(part.Width, c.Right), Math.Max(part.Height, c.Bottom));
                 tabs.TabPages.Add(page);
             }
+            int width = Math.Max(part.Width + 8, 660);
+            int bottom = part.Height + 34;
+            tabs.SetBounds(0, 0, width, bottom);
             Controls.Add(tabs);
 
-            AddButton(cmdRead, "Read", 8, cmdRead_Click);
-            AddButton(cmdSync, "Sync", 89, cmdSync_Click);
+            AddButton(cmdRead, "Read", 8, bottom, cmdRead_Click);
+            AddButton(cmdSync, "Sync", 89, bottom, cmdSync_Click);
             txtSource.BorderStyle = BorderStyle.Fixed3D;
-            txtSource.SetBounds(176, 382, 260, 18);
+            txtSource.SetBounds(176, bottom + 10, 300, 18);
             Controls.Add(txtSource);
-            Button cmdOK = new Button(), cmdCancel = new Button();
-            AddButton(cmdOK, "OK", width - 154, cmdOK_Click);
-            AddButton(cmdCancel, "Cancel", width - 73, (s, e) => Close());
+            Button cmdCancel = new Button();
+            AddButton(cmdOK, "OK", width - 164, bottom, cmdOK_Click);
+            AddButton(cmdCancel, "Cancel", width - 83, bottom, (s, e) => Close());
             CancelButton = cmdCancel;
-            ClientSize = new Size(width + 8, 412);
+            ClientSize = new Size(width, bottom + 40);
             FormBorderStyle = FormBorderStyle.FixedDialog;
             MaximizeBox = false;
             MinimizeBox = false;
@@ -72,10 +78,10 @@ namespace SensorEdit
             Load += (s, e) => ReadFromFile();
         }
 
-        void AddButton(Button button, string text, int x, EventHandler click)
+        void AddButton(Button button, string text, int x, int y, EventHandler click)
         {
             button.Text = text;
-            button.SetBounds(x, 380, 75, 23);
+            button.SetBounds(x, y + 8, 75, 23);
             button.Click += click;
             Controls.Add(button);
         }
@@ -395,64 +401,76 @@ namespace SensorEdit
         {
             if (!BeginDevice())
                 return;
-            byte motion = 0, triggered = 0, lastOn = 0, ping = 0;
-            if (m_Pir[0] != null)
+            try
             {
-                m_Cyvetia.SensorMotionTurnOnRead(m_Address, out motion);
-                m_Cyvetia.SensorTriggeredByOthersRead(m_Address, out triggered);
-                m_Cyvetia.SensorLastOnRead(m_Address, out lastOn);
-                ping = m_Cyvetia.SensorPingRead(m_Address);
-            }
-            PeShared shared = new PeShared();
-            byte r1 = 0, r2 = 0, r3 = 0, r4 = 0, step = 0, tolerance = 0, time = 0;
-            if (m_Pe[0] != null)
-            {
-                float on, off;
-                shared.Following = m_Cyvetia.PELuxFollowingRead(m_Address);
-                m_Cyvetia.SensorOffOnSceneRead(m_Address, out shared.SceneLock);
-                shared.Twilight = m_Cyvetia.SensorPETwilightEnableRead(m_Address);
-                m_Cyvetia.SensorLuxTwiligthOnRead(m_Address, out on);
-                m_Cyvetia.SensorLuxTwiligthOffRead(m_Address, out off);
-                shared.TwilightOn = (int)on;
-                shared.TwilightOff = (int)off;
-                shared.UsePir = m_Cyvetia.SensorPETwilightPirModeRead(m_Address) != 0;
-                m_Cyvetia.SensorPEALLCRead(m_Address, 1, out r1);
-                m_Cyvetia.SensorPEALLCRead(m_Address, 2, out r2);
-                m_Cyvetia.SensorPEALLCRead(m_Address, 3, out r3);
-                m_Cyvetia.SensorPEALLCRead(m_Address, 4, out r4);
-                m_Cyvetia.SensorPEStepRateRead(m_Address, out step);
-                m_Cyvetia.SensorPELuxToleranceRead(m_Address, out tolerance);
-                m_Cyvetia.SensorPELightActionTimeRead(m_Address, out time);
-            }
-            for (byte p = 0; p < PROFILES; p++)
-            {
-                SensorControl sc = m_Pir[p];
-                if (sc != null)
+                byte motion = 0, triggered = 0, lastOn = 0, ping = 0;
+                if (m_Pir[0] != null)
                 {
-                    // The motion flag first: the detection mode is derived from it.
-                    sc.SetEnableMotionOn(motion);
-                    sc.SetEnableSensorPing(ping);
-                    sc.SetTriggeredByOthers(triggered);
-                    sc.SetSensorLastOn(lastOn);
-                    sc.SensorConfigReadFromDevice(m_Address, true, p);
-                    sc.SensorTargetsReadFromDevice(m_Address, true, p);
+                    m_Cyvetia.SensorMotionTurnOnRead(m_Address, out motion);
+                    m_Cyvetia.SensorTriggeredByOthersRead(m_Address, out triggered);
+                    m_Cyvetia.SensorLastOnRead(m_Address, out lastOn);
+                    ping = m_Cyvetia.SensorPingRead(m_Address);
                 }
-                PeControl pc = m_Pe[p];
-                if (pc != null)
+                PeShared shared = new PeShared();
+                byte r1 = 0, r2 = 0, r3 = 0, r4 = 0, step = 0, tolerance = 0, time = 0;
+                if (m_Pe[0] != null)
                 {
-                    pc.PEConfigReadFromDevice(m_Address, p, sc == null);
-                    if (sc == null)
-                        pc.PETargetsReadFromDevice(m_Address, true, p);
-                    pc.SetEnableLuxFollowing(shared.Following);
-                    pc.SetEnableSceneLock(shared.SceneLock);
-                    pc.SetEnableTwilight(shared.Twilight);
-                    if (p == 0)
-                        pc.Prime(r1, r2, r3, r4, step, tolerance, time, shared.TwilightOff, shared.TwilightOn, shared.UsePir);
+                    float on, off;
+                    shared.Following = m_Cyvetia.PELuxFollowingRead(m_Address);
+                    m_Cyvetia.SensorOffOnSceneRead(m_Address, out shared.SceneLock);
+                    shared.Twilight = m_Cyvetia.SensorPETwilightEnableRead(m_Address);
+                    m_Cyvetia.SensorLuxTwiligthOnRead(m_Address, out on);
+                    m_Cyvetia.SensorLuxTwiligthOffRead(m_Address, out off);
+                    shared.TwilightOn = (int)on;
+                    shared.TwilightOff = (int)off;
+                    shared.UsePir = m_Cyvetia.SensorPETwilightPirModeRead(m_Address) != 0;
+                    m_Cyvetia.SensorPEALLCRead(m_Address, 1, out r1);
+                    m_Cyvetia.SensorPEALLCRead(m_Address, 2, out r2);
+                    m_Cyvetia.SensorPEALLCRead(m_Address, 3, out r3);
+                    m_Cyvetia.SensorPEALLCRead(m_Address, 4, out r4);
+                    m_Cyvetia.SensorPEStepRateRead(m_Address, out step);
+                    m_Cyvetia.SensorPELuxToleranceRead(m_Address, out tolerance);
+                    m_Cyvetia.SensorPELightActionTimeRead(m_Address, out time);
                 }
+                for (byte p = 0; p < PROFILES; p++)
+                {
+                    SensorControl sc = m_Pir[p];
+                    if (sc != null)
+                    {
+                        // The motion flag first: the detection mode is derived from it.
+                        sc.SetEnableMotionOn(motion);
+                        sc.SetEnableSensorPing(ping);
+                        sc.SetTriggeredByOthers(triggered);
+                        sc.SetSensorLastOn(lastOn);
+                        sc.SensorConfigReadFromDevice(m_Address, true, p);
+                        sc.SensorTargetsReadFromDevice(m_Address, true, p);
+                    }
+                    PeControl pc = m_Pe[p];
+                    if (pc != null)
+                    {
+                        pc.PEConfigReadFromDevice(m_Address, p, sc == null);
+                        if (sc == null)
+                            pc.PETargetsReadFromDevice(m_Address, true, p);
+                        pc.SetEnableLuxFollowing(shared.Following);
+                        pc.SetEnableSceneLock(shared.SceneLock);
+                        pc.SetEnableTwilight(shared.Twilight);
+                        if (p == 0)
+                            pc.Prime(r1, r2, r3, r4, step, tolerance, time, shared.TwilightOff, shared.TwilightOn, shared.UsePir);
+                    }
+                }
+                SetAllDirty(false);
+                txtSource.Text = SwitchConst.TEXT_CONFIG_DEVICE_ORIGINAL;
             }
-            EndDevice();
-            SetAllDirty(false);
-            txtSource.Text = SwitchConst.TEXT_CONFIG_DEVICE_ORIGINAL;
+            catch (ArgumentException ex)
+            {
+                // A list the editor has holds no entry for a value the device returned (an
+                // unprogrammed device holds zeros).
+                MessageBox.Show("The device holds a setting this editor does not know: " + ex.Message);
+            }
+            finally
+            {
+                EndDevice();
+            }
         }
 
         /// <summary>Writes the dirty profiles, then (if any was) the flags and settings shared by all.</summary>

@@ -177,7 +177,10 @@ namespace SensorEdit
             switchProfile2.Profile = 1;
             switchProfile3.Profile = 2;
             switchProfile4.Profile = 3;
-
+            // Under Mono the form's scaling misses the controls in the tab pages: each profile
+            // control takes the size of its own (scaled) contents.
+            foreach (Control profile in new Control[] { switchProfile1, switchProfile2, switchProfile3, switchProfile4 })
+                profile.AutoSize = true;
         }
 
         /// <summary>
@@ -436,6 +439,11 @@ namespace SensorEdit
             ecg.DeviceType = RenleLio.DeviceCode.DALI_CYVETIA_SWITCH;
             ecg.Address = m_Address;
             ecg.QueryResult = RenleLio.Queries.YES;
+            // And it keeps the identity SensorMain handed in.
+            ecg.SerialNumber = SerialNumber;
+            ecg.VersionNumber = (uint)m_VersionNumber;
+            ecg.SwitchCount = (byte)SwitchCount;
+            ecg.SlaveType = m_SlaveType;
 
             profile = ecg.Profiles[0];
             switchProfile1.SwitchTargetsGet(out st0_1, out st0_2, out st0_3, out st0_4);
@@ -676,23 +684,24 @@ namespace SensorEdit
 
             switch (m_Pos)
             {
-                // Steps 1 to 12 read targets, actions and config, three per profile. The last
-                // argument is the device profile index 0 to 3 that matches the control.
+                // Steps 1 to 12 read targets, config and actions, three per profile (the config
+                // first: the switch type primes the action lists). The last argument is the
+                // device profile index 0 to 3 that matches the control.
                 case 1: switchProfile1.SwitchTargetsReadFromDevice(m_Address, true, 0); break;
-                case 2: switchProfile1.SwitchActionsReadFromDevice(m_Address, true, 0); break;
-                case 3: switchProfile1.SwitchConfigReadFromDevice(m_Address, true, 0); break;
+                case 2: switchProfile1.SwitchConfigReadFromDevice(m_Address, true, 0); break;
+                case 3: switchProfile1.SwitchActionsReadFromDevice(m_Address, true, 0); break;
 
                 case 4: switchProfile2.SwitchTargetsReadFromDevice(m_Address, true, 1); break;
-                case 5: switchProfile2.SwitchActionsReadFromDevice(m_Address, true, 1); break;
-                case 6: switchProfile2.SwitchConfigReadFromDevice(m_Address, true, 1); break;
+                case 5: switchProfile2.SwitchConfigReadFromDevice(m_Address, true, 1); break;
+                case 6: switchProfile2.SwitchActionsReadFromDevice(m_Address, true, 1); break;
 
                 case 7: switchProfile3.SwitchTargetsReadFromDevice(m_Address, true, 2); break;
-                case 8: switchProfile3.SwitchActionsReadFromDevice(m_Address, true, 2); break;
-                case 9: switchProfile3.SwitchConfigReadFromDevice(m_Address, true, 2); break;
+                case 8: switchProfile3.SwitchConfigReadFromDevice(m_Address, true, 2); break;
+                case 9: switchProfile3.SwitchActionsReadFromDevice(m_Address, true, 2); break;
 
                 case 10: switchProfile4.SwitchTargetsReadFromDevice(m_Address, true, 3); break;
-                case 11: switchProfile4.SwitchActionsReadFromDevice(m_Address, true, 3); break;
-                case 12: switchProfile4.SwitchConfigReadFromDevice(m_Address, true, 3); break;
+                case 11: switchProfile4.SwitchConfigReadFromDevice(m_Address, true, 3); break;
+                case 12: switchProfile4.SwitchActionsReadFromDevice(m_Address, true, 3); break;
 
                 case 13: 
                     // User sequences exist once per switch and are shown only on switchProfile1.
@@ -847,9 +856,9 @@ namespace SensorEdit
 
                 // Profile sequence steps are gated on ProfileSequenceDirty, not on Dirty.
                 case 15: if (switchProfile1.ProfileSequenceDirty) switchProfile1.SwitchProfileSequenceWriteToDevice(m_Address, true, 0); break;
-                case 16: if (switchProfile2.ProfileSequenceDirty) switchProfile1.SwitchProfileSequenceWriteToDevice(m_Address, true, 1); break;
-                case 17: if (switchProfile3.ProfileSequenceDirty) switchProfile1.SwitchProfileSequenceWriteToDevice(m_Address, true, 2); break;
-                case 18: if (switchProfile4.ProfileSequenceDirty) switchProfile1.SwitchProfileSequenceWriteToDevice(m_Address, true, 4); break;
+                case 16: if (switchProfile2.ProfileSequenceDirty) switchProfile2.SwitchProfileSequenceWriteToDevice(m_Address, true, 1); break;
+                case 17: if (switchProfile3.ProfileSequenceDirty) switchProfile3.SwitchProfileSequenceWriteToDevice(m_Address, true, 2); break;
+                case 18: if (switchProfile4.ProfileSequenceDirty) switchProfile4.SwitchProfileSequenceWriteToDevice(m_Address, true, 3); break;
 
                 // Steps 19 to 26 are not gated on any dirty flag, so they go out on every write,
                 // including an OK with nothing changed.
