@@ -127,8 +127,8 @@ namespace SensorEdit
 
         /// <summary>
         /// Points the four profile tabs at the chosen switch (the switch SwitchSelectSet names
-        /// before each device access) with the types that switch offers; when connected, its
-        /// configuration is read from the device.
+        /// before each device access) with the types that switch offers; when the user picks it
+        /// while connected, its configuration is read from the device.
         /// </summary>
         private void cbSelectSwitch_SelectedIndexChanged(object sender, EventArgs e)
         {
@@ -140,7 +140,7 @@ namespace SensorEdit
                 profile.UpdateDisplayOptions();
                 profile.PopulateDefaultActions();
             }
-            if (m_Cyvetia != null && m_Cyvetia.IsConnected())
+            if (Visible && m_Cyvetia.IsConnected())
                 cmdDeviceRead_Click(sender, e);
         }
 

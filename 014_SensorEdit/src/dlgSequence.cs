@@ -31,56 +31,66 @@ namespace SensorEdit
             m_Seq = new byte[count, 5];
             m_Actions = new ucSequenceAction[count, 3];
             m_Delays = new NumericUpDown[count, 2];
+            int width = 0;
             for (int s = 0; s < count; s++)
             {
                 m_Seq[s, 0] = m_Seq[s, 2] = m_Seq[s, 4] = 0xFF;
                 GroupBox gb = new GroupBox();
                 gb.Text = count == 1 ? "Sequence" : "Sequence " + (s + 1);
-                gb.SetBounds(8, 8 + s * 100, 590, 92);
+                // The step pickers come scaled to the screen's font: each column starts where the
+                // one before ends.
+                int x = 10;
                 for (int step = 0; step < 3; step++)
                 {
-                    Label lb = new Label();
-                    lb.Text = "Step " + (step + 1);
-                    lb.SetBounds(10 + step * 200, 18, 120, 14);
                     ucSequenceAction action = new ucSequenceAction();
-                    action.Location = new Point(10 + step * 200, 34);
+                    action.Location = new Point(x, 36);
                     m_Actions[s, step] = action;
-                    gb.Controls.Add(lb);
+                    AddLabel(gb, "Step " + (step + 1), x);
                     gb.Controls.Add(action);
+                    x = action.Right + 6;
                     if (step == 2)
                         break;
-                    Label lbDelay = new Label();
-                    lbDelay.Text = "then wait";
-                    lbDelay.SetBounds(140 + step * 200, 18, 60, 14);
                     NumericUpDown delay = new NumericUpDown();
                     delay.Maximum = 255;
-                    delay.SetBounds(140 + step * 200, 34, 55, 20);
+                    delay.SetBounds(x, 36, 60, 20);
                     m_Delays[s, step] = delay;
-                    gb.Controls.Add(lbDelay);
+                    AddLabel(gb, "then wait", x);
                     gb.Controls.Add(delay);
+                    x = delay.Right + 10;
                 }
+                gb.SetBounds(8, 8 + s * 100, x, 92);
+                width = x + 16;
                 Controls.Add(gb);
             }
 
             Button cmdOK = new Button();
             cmdOK.Text = "OK";
             cmdOK.DialogResult = DialogResult.OK;
-            cmdOK.SetBounds(442, 12 + count * 100, 75, 23);
+            cmdOK.SetBounds(width - 170, 12 + count * 100, 75, 23);
             cmdOK.Click += cmdOK_Click;
             Button cmdCancel = new Button();
             cmdCancel.Text = "Cancel";
             cmdCancel.DialogResult = DialogResult.Cancel;
-            cmdCancel.SetBounds(523, 12 + count * 100, 75, 23);
+            cmdCancel.SetBounds(width - 89, 12 + count * 100, 75, 23);
             Controls.Add(cmdOK);
             Controls.Add(cmdCancel);
             AcceptButton = cmdOK;
             CancelButton = cmdCancel;
-            ClientSize = new Size(606, 44 + count * 100);
+            ClientSize = new Size(width, 44 + count * 100);
             FormBorderStyle = FormBorderStyle.FixedDialog;
             MaximizeBox = false;
             MinimizeBox = false;
             ShowInTaskbar = false;
             StartPosition = FormStartPosition.CenterParent;
+        }
+
+        static void AddLabel(GroupBox gb, string text, int x)
+        {
+            Label lb = new Label();
+            lb.Text = text;
+            lb.AutoSize = true;
+            lb.Location = new Point(x, 18);
+            gb.Controls.Add(lb);
         }
 
         protected void Set(int seq, byte Action1, byte Delay1, byte Action2, byte Delay2, byte Action3)
