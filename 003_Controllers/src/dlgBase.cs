@@ -37,7 +37,7 @@ namespace Controllers
         /// <summary>Adds a button at the right of the last row.</summary>
         protected Button AddSideButton(string sText, System.EventHandler onClick)
         {
-            Button button = new Button { Text = sText, Location = new Point(400, m_Y - 28), Size = new Size(30, 21) };
+            Button button = new Button { Text = sText, Location = new Point(400, m_Y - 29), Size = new Size(32, 23) };
             button.Click += onClick;
             Controls.Add(button);
             return button;

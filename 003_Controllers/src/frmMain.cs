@@ -169,6 +169,9 @@ namespace Controllers
 		public frmMain()
 		{
 			InitializeComponent();
+            // Mono's ToolStripComboBox does not raise its Click for a click on the combo box.
+            if (Type.GetType("Mono.Runtime") != null)
+                cboGroupSearch.ComboBox.Click += new System.EventHandler(this.cboGroupSearch_Click);
             Settings property = new Settings();
             DateTime timeNow = new DateTime(2011, 11, 30);
             m_Dongle.DongleInitialise();
@@ -233,13 +236,14 @@ namespace Controllers
                 // Get a set of site name site numbers
                 ArrayList sites = m_Linq.GetUniqueSiteID();
                 // Each site's FillTree result overwrites m_Node and m_SiteID. After loading, both
-                // refer to the last site, which is where custom zones are created and refreshed.
+                // refer to the last site.
                 foreach (int site in sites)
                 {
                     m_SiteID = site;
                     m_Node = mtreeview.FillTree(tvwGateways, site);
-                    PrimeGroups();
                 }
+                // PrimeGroups walks every site's controllers, so it runs once, after all sites.
+                PrimeGroups();
 
                 m_DALISql.Close();
             }
@@ -1607,10 +1611,21 @@ namespace Controllers
 
               m_DALISql.Open(m_ConnectionString);
               m_DALISql.InsertCustom(dali);
-              // The refresh uses m_Node and m_SiteID as PrimeTheTree left them.
-              m_mtreeview.FillCustom(m_Node, m_SiteID);
+              // The refresh is of the zone's own site.
+              m_mtreeview.FillCustom(SiteNode(dali.SiteID), dali.SiteID);
               m_DALISql.Close();
           }
+      }
+
+      /// <summary>The tree's node of a site; the last site's node if the site has none.</summary>
+      private TreeNode SiteNode(int SiteID)
+      {
+          foreach (TreeNode node in tvwGateways.Nodes)
+          {
+              if (((DALINodeObject)node.Tag).SiteID == SiteID)
+                  return node;
+          }
+          return m_Node;
       }
 
       private void lvwGateways_SelectedIndexChanged(object sender, EventArgs e)
@@ -1655,7 +1670,9 @@ namespace Controllers
                 {
                     m_DALISql.Open(m_ConnectionString);
                     m_DALISql.DeleteCustom(dno.ID);
-                    mtreeview.FillCustom(m_Node, m_SiteID);
+                    // A zone node sits under the Custom node of its site's node.
+                    TreeNode site = tvwGateways.SelectedNode.Parent.Parent;
+                    mtreeview.FillCustom(site, ((DALINodeObject)site.Tag).SiteID);
                     m_DALISql.Close();
                 }
               }
@@ -1950,7 +1967,7 @@ namespace Controllers
               sTemp = lvwGateways.Items[idx].SubItems[0].Text.Trim();
               nSite = int.Parse(sTemp);
 
-              sTemp = lvwGroups.Items[idx].SubItems[2].Text.Trim();
+              sTemp = lvwGateways.Items[idx].SubItems[1].Text.Trim();
               int nControllerID = int.Parse(sTemp);
 
               sTemp = lvwGateways.Items[idx].SubItems[1].Text.Trim();

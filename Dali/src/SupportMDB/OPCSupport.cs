@@ -1,3 +1,4 @@
+using System.Data.Common;
 using System.Data.OleDb;
 
 namespace DaliSupportMDB
@@ -5,32 +6,46 @@ namespace DaliSupportMDB
     /// <summary>
     /// A controller's own Access database (.mdb: Project, Groups, Timer, Sequences, Holidays),
     /// opened through the Jet OLE DB provider. Open and the queries throw what the provider
-    /// throws; where Jet isn't installed, Open fails.
+    /// throws; where OLE DB or Jet isn't installed, Open fails.
     /// </summary>
     public class OPCSupport
     {
-        private OleDbConnection m_Connection;
+        private DbConnection m_Connection;
 
         public void Open(string FullPath)
         {
             Close();
-            m_Connection = new OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + FullPath);
+            // Through the provider's factory: where OLE DB isn't implemented, no connection is
+            // made (whose clean-up would fail later) and GetFactory throws instead.
+            m_Connection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection();
+            m_Connection.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + FullPath;
             m_Connection.Open();
         }
 
         /// <summary>The caller reads and closes the reader before the next statement.</summary>
         public OleDbDataReader RetrieveList(string sSQL)
         {
-            return new OleDbCommand(sSQL, m_Connection).ExecuteReader();
+            return (OleDbDataReader)Command(sSQL).ExecuteReader();
         }
 
         /// <summary>Runs a statement; its "?" placeholders take the values in their order.</summary>
         public int ExecuteSql(string sSQL, params object[] Values)
         {
-            OleDbCommand cmd = new OleDbCommand(sSQL, m_Connection);
+            DbCommand cmd = Command(sSQL);
             foreach (object value in Values)
-                cmd.Parameters.AddWithValue("?", value ?? System.DBNull.Value);
+            {
+                DbParameter parameter = cmd.CreateParameter();
+                parameter.Value = value ?? System.DBNull.Value;
+                cmd.Parameters.Add(parameter);
+            }
             return cmd.ExecuteNonQuery();
+        }
+
+        private DbCommand Command(string sSQL)
+        {
+            DbCommand cmd = m_Connection.CreateCommand();
+            cmd.CommandText = sSQL;
+            return cmd;
         }
 
         public void Close()
