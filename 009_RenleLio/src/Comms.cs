@@ -7,7 +7,16 @@ namespace RenleLio
         public enum DaliReturn
         {
             DaliOk, DaliData, DaliNo, DaliError,
-            SocketError
+            SocketError,
+            // The wizard's names for the same results
+            daliReply = DaliData, daliSendFailed = DaliNo, daliUncertain = DaliError, daliInvalidData = SocketError,
+            DALI_SUCCESS = DaliData
+        }
+
+        /// <summary>Address types of a DALI frame, as DaliSocket numbers them.</summary>
+        public enum CommsMode : byte
+        {
+            BROADCAST = 0, ADDRESS = 2, GEARSEND = 3
         }
 
         public enum SLAVE_TYPE
@@ -16,7 +25,8 @@ namespace RenleLio
             DOUBLE_SLAVE,
             ROTARY_SLAVE,
             AUDIO_SPEAKER,
-            DISABLED
+            DISABLED,
+            NOT_PRESENT
         }
      
 
@@ -894,7 +904,7 @@ namespace RenleLio
             enhancedSet(DTR2, bAddress, DeviceFamily, bTarget4, bExtended);
         }
 
-        public void SensorTargetsRead(byte bAddress, byte Profile, bool bExtended, out byte bTarget1, out byte bTarget2, out byte bTarget3, out byte bTarget4)
+        public void SensorTargetsRead(byte bAddress, byte Profile, bool bExtended, ref byte bTarget1, ref byte bTarget2, ref byte bTarget3, ref byte bTarget4)
         {
             byte DTR2 = 228;
             DTR2 += Profile;
