@@ -13,13 +13,19 @@ namespace Dali.Common
         public const string AccessDbFolderKey = "AccessDbFolder";
         public const string ConnectionStringName = "DALIBuildings";
 
+        // The values this program saved last: Mono doesn't reload a section that it saved.
+        static string s_SavedAccessDbFolder;
+        static string s_SavedConnectionString;
+
         public static string GetAccessDbFolder()
         {
-            return ConfigurationManager.AppSettings[AccessDbFolderKey] ?? string.Empty;
+            return s_SavedAccessDbFolder ?? ConfigurationManager.AppSettings[AccessDbFolderKey] ?? string.Empty;
         }
 
         public static string GetConnectionString()
         {
+            if (s_SavedConnectionString != null)
+                return s_SavedConnectionString;
             ConnectionStringSettings setting = ConfigurationManager.ConnectionStrings[ConnectionStringName];
             return setting == null ? string.Empty : setting.ConnectionString;
         }
@@ -31,11 +37,13 @@ namespace Dali.Common
             config.AppSettings.Settings.Add(AccessDbFolderKey, folder);
             config.Save(ConfigurationSaveMode.Modified);
             ConfigurationManager.RefreshSection("appSettings");
+            s_SavedAccessDbFolder = folder;
         }
 
         public static void UpdateConnectionString(string connectionString)
         {
             SaveConnectionString(ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None), connectionString);
+            s_SavedConnectionString = connectionString;
         }
 
         /// <summary>Updates the connection string in the .config of another program of the suite.</summary>
