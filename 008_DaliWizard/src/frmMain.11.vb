@@ -137,7 +137,7 @@ Partial Public Class frmMain
         ' The two sends pass the start location and then the bank, the same values
         ' ReadSerialNumEnhanced writes with WriteDTR and WriteDTR1.
         DaliSend(RenleLio.Comms.CommsMode.GEARSEND, &HA3, True, Start, Reply, False)
-        DaliSend(RenleLio.Comms.CommsMode.GEARSEND, &HB3, True, bytBank, Reply, False)
+        DaliSend(RenleLio.Comms.CommsMode.GEARSEND, &HC3, True, bytBank, Reply, False)
 
         buf = New Byte(14) {}
         ' The same read command is repeated four times, so this relies on the gear moving its read
