@@ -60,7 +60,7 @@ Partial Public Class frmMain
                 ' The configuration timer always runs at the scan rate.
                 tmrConfig.Interval = tmrScan.Interval
             End If
-            If My.Settings.CycleInterval < 0 Or My.Settings.ScanInterval > 10000 Then
+            If My.Settings.CycleInterval < 0 Or My.Settings.CycleInterval > 10000 Then
                 Beep()
             Else
                 tmrCycle.Interval = My.Settings.CycleInterval
