@@ -116,9 +116,9 @@ namespace UtilityLibrary.Wizards
                 WizardPageBase page = m_Pages[value];
                 page.Visible = true;
                 page.BringToFront();
-                // Focus moves into the new page (or onto the buttons), so the old page gets Leave
-                // and the new one Enter.
-                if (!page.SelectNextControl(null, true, true, true, true))
+                // Focus moves into the new page (onto the page itself when none of its controls
+                // is enabled, else onto the buttons), so the old page gets Leave and the new one Enter.
+                if (!page.SelectNextControl(null, true, true, true, true) && !page.Focus())
                     (m_Next.Enabled ? m_Next : m_Cancel).Select();
                 foreach (WizardPageBase other in m_Pages)
                     if (other != page) other.Visible = false;
