@@ -118,8 +118,12 @@ namespace UtilityLibrary.Wizards
                 page.BringToFront();
                 // Focus moves into the new page (onto the page itself when none of its controls
                 // is enabled, else onto the buttons), so the old page gets Leave and the new one Enter.
-                if (!page.SelectNextControl(null, true, true, true, true) && !page.Focus())
-                    (m_Next.Enabled ? m_Next : m_Cancel).Select();
+                if (!page.SelectNextControl(null, true, true, true, true))
+                {
+                    page.Select();
+                    if (ActiveControl != page)
+                        (m_Next.Enabled ? m_Next : m_Cancel).Select();
+                }
                 foreach (WizardPageBase other in m_Pages)
                     if (other != page) other.Visible = false;
                 UpdateFrame();
