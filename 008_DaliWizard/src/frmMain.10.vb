@@ -1099,7 +1099,7 @@ Partial Public Class frmMain
         If FromAddress = ToAddress Then Return True
 
         'Make sure there is nothing else at the SwapPoint address
-        If QueryCommand(SwapPoint, 145, bytBuffer) = RenleLio.Comms.DaliReturn.daliOK Then Return False
+        If QueryCommand(SwapPoint, 145, bytBuffer) = RenleLio.Comms.DaliReturn.daliReply Then Return False
 
         'Move the intended address to the SwapPoint address
         If Not MoveAddress(ToAddress, SwapPoint) Then Return False
