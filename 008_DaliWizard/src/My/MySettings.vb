@@ -8,8 +8,8 @@ Namespace My
         ''' again before the save, so every setting is written as it stands.
         ''' </summary>
         Private Sub MySettings_SettingsSaving(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.SettingsSaving
-            For Each v As System.Configuration.SettingsPropertyValue In PropertyValues
-                v.PropertyValue = v.PropertyValue
+            For Each p As System.Configuration.SettingsProperty In Properties
+                PropertyValues(p.Name).PropertyValue = Me(p.Name)
             Next
         End Sub
     End Class
