@@ -116,10 +116,14 @@ namespace UtilityLibrary.Wizards
                 WizardPageBase page = m_Pages[value];
                 page.Visible = true;
                 page.BringToFront();
-                // Focus moves into the new page (or onto the buttons), so the old page gets Leave
-                // and the new one Enter.
+                // Focus moves into the new page (onto the page itself when none of its controls
+                // is enabled, else onto the buttons), so the old page gets Leave and the new one Enter.
                 if (!page.SelectNextControl(null, true, true, true, true))
-                    (m_Next.Enabled ? m_Next : m_Cancel).Select();
+                {
+                    page.Select();
+                    if (ActiveControl != page)
+                        (m_Next.Enabled ? m_Next : m_Cancel).Select();
+                }
                 foreach (WizardPageBase other in m_Pages)
                     if (other != page) other.Visible = false;
                 UpdateFrame();
