@@ -8,16 +8,11 @@ Imports System.Windows.Forms
 ''' </summary>
 Public Class AnalyzeTests
 
-    Private Shared Function Scanned(Optional ByVal line As String = "--devices 4") As WizardHarness
-        Dim w As New WizardHarness(line)
-        Try
-            w.Connect()
-            w.Scan()
-        Catch
-            w.Dispose()
-            Throw
-        End Try
-        Return w
+    Private Shared Function Scanned() As WizardHarness
+        Return WizardHarness.Ready("--devices 4", Sub(w)
+                                                      w.Connect()
+                                                      w.Scan()
+                                                  End Sub)
     End Function
 
     <Fact>

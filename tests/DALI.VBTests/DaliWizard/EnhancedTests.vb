@@ -1,4 +1,3 @@
-Imports System.Collections.Generic
 Imports System.Linq
 Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
@@ -9,244 +8,247 @@ Imports System.Windows.Forms
 ''' addresses 0-3: connect, scan them on the Analyze page's enhanced tab, then each job.
 ''' </summary>
 Public Class EnhancedTests
-    Private Const PAGE_ANALYZE As Integer = 3
-    Private Const PAGE_ENHANCED As Integer = 6
+    Private Const DEVICES As String = "lvwConfigEnhanced"
+    Private Const LISTED As String = "lvwDevicesEnhanced"
 
     ''' <param name="kinds">the stand-in's enhanced devices at addresses 0, 1 … (the fewer, the faster the scan)</param>
-    Friend Shared Function Enhanced(ByVal kinds As String) As WizardRun
-        Return WizardRun.Ready(kinds, Sub(run)
-                                          run.Connect()
-                                          run.GoToPage(PAGE_ANALYZE)
-                                          run.Find(Of TabControl)("tabAnalyze").SelectedIndex = 1
-                                          run.Scan(run.Find(Of Button)("butScan"))
-                                          run.GoToPage(PAGE_ENHANCED)
-                                          Assert.Equal(kinds.Split(","c).Length, Devices(run).Items.Count)
-                                      End Sub)
+    ''' <param name="nextStart">the wizard starts with the settings saved before, not the defaults</param>
+    Private Shared Function Enhanced(ByVal kinds As String, Optional ByVal nextStart As Boolean = False) As WizardHarness
+        Return WizardHarness.Ready("--devices 4 --enhanced " & kinds,
+                                   Sub(w)
+                                       w.Connect()
+                                       w.GoToPage(WizardHarness.PAGE_ANALYZE)
+                                       w.Find(Of TabControl)("tabAnalyze").SelectedIndex = 1
+                                       w.Scan()
+                                       w.GoToPage(WizardHarness.PAGE_ENHANCED)
+                                       Assert.Equal(kinds.Split(","c).Length, w.Items(DEVICES).Length)
+                                       w.Dialogs.Clear()
+                                   End Sub, nextStart)
     End Function
 
-    Private Shared Function Devices(ByVal run As WizardRun) As ListView
-        Return run.Find(Of ListView)("lvwConfigEnhanced")
-    End Function
-
-    Private Shared Sub Menu(ByVal run As WizardRun, ByVal text As String)
-        WizardRun.MenuItem(Devices(run), text).PerformClick()
+    Private Shared Sub Menu(ByVal w As WizardHarness, ByVal text As String)
+        WizardHarness.MenuItem(w.Find(Of ListView)(DEVICES), text).PerformClick()
         Application.DoEvents()
     End Sub
 
     ''' <summary>How often the stand-in was sent this DALI frame (address byte and data, hex).</summary>
-    Private Shared Function Sent(ByVal run As WizardRun, ByVal frame As String) As Integer
-        Return Regex.Matches(run.Output, "TCP \$0001300100" & frame).Count
+    Private Shared Function Sent(ByVal w As WizardHarness, ByVal frame As String) As Integer
+        Return Regex.Matches(w.Output, "TCP \$0001300100" & frame).Count
+    End Function
+
+    ''' <summary>The profile the selected device reports (Get Profile).</summary>
+    Private Shared Function Profile(ByVal w As WizardHarness) As String
+        w.Click("cmdGetProfile")
+        Return w.Find(Of TextBox)("txtCurrentProfile").Text
+    End Function
+
+    ''' <summary>True once the stand-in's enhanced device at this address shows itself.</summary>
+    Private Shared Function Identifies(ByVal w As WizardHarness, ByVal address As Integer) As Boolean
+        Return WizardHarness.WaitFor(Function() w.Output.Contains("enhanced device " & address & " identifies"))
+    End Function
+
+    ''' <summary>The editor that a double click on the list's device at this address opens (cancelled).</summary>
+    Private Shared Function Editor(ByVal w As WizardHarness, ByVal list As String, ByVal address As Byte) As String
+        Dim opened As String = Nothing
+        w.ClickItem(list, address)
+        w.Answer(Sub(f)
+                     opened = f.GetType().Name
+                     f.DialogResult = DialogResult.Cancel
+                 End Sub)
+        WizardHarness.Raise(w.Find(Of ListView)(list), "OnDoubleClick", EventArgs.Empty)
+        Assert.True(w.AllAnswered())
+        Return opened
     End Function
 
     <Fact>
     Public Sub ProfilesAreSetAndReadBack()
-        Using run As WizardRun = Enhanced("switch,sensor")
-            Dim current As TextBox = run.Find(Of TextBox)("txtCurrentProfile")
-            WizardRun.ClickItem(Devices(run), 0)
-            WizardRun.Click(run.Find(Of Button)("cmdSetProfile3"))
-            WizardRun.Click(run.Find(Of Button)("cmdGetProfile"))
-            Assert.Equal("Current Profile 3", current.Text)
-            WizardRun.ClickItem(Devices(run), 1)
-            WizardRun.Click(run.Find(Of Button)("cmdGetProfile"))
-            Assert.Equal("Current Profile 1", current.Text)
+        Using w As WizardHarness = Enhanced("switch,sensor")
+            w.ClickItem(DEVICES, 0)
+            w.Click("cmdSetProfile3")
+            Assert.Equal("Current Profile 3", Profile(w))
+            w.ClickItem(DEVICES, 1)
+            Assert.Equal("Current Profile 1", Profile(w))
         End Using
     End Sub
 
     <Fact>
     Public Sub IdentifyMakesTheSelectedDeviceShowItself()
-        Using run As WizardRun = Enhanced("switch,sensor")
-            WizardRun.ClickItem(Devices(run), 1)
-            WizardRun.Click(run.Find(Of Button)("cmdIdendifyEnhanced"))
-            Assert.True(WizardRun.WaitFor(Function() run.Output.Contains("enhanced device 1 identifies")))
-            Assert.DoesNotContain("enhanced device 0 identifies", run.Output)
+        Using w As WizardHarness = Enhanced("switch,sensor")
+            w.ClickItem(DEVICES, 1)
+            w.Click("cmdIdendifyEnhanced")
+            Assert.True(Identifies(w, 1))
+            Assert.DoesNotContain("enhanced device 0 identifies", w.Output)
         End Using
     End Sub
 
     <Fact>
     Public Sub SelectFindsTheDeviceWhoseButtonIsPressed()
-        Using run As WizardRun = Enhanced("switch,pressed-sensor")
-            WizardRun.Click(run.Find(Of Button)("cmdSelectEnhanced"))
-            Assert.True(WizardRun.WaitFor(Function() Devices(run).SelectedItems.Count = 1))
-            Assert.Equal(1, CInt(Devices(run).SelectedItems(0).Tag))
-            Assert.False(run.Timer("tmrPollSelect").Enabled)
+        Using w As WizardHarness = Enhanced("switch,pressed-sensor")
+            Dim list As ListView = w.Find(Of ListView)(DEVICES)
+            w.Click("cmdSelectEnhanced")
+            Assert.True(WizardHarness.WaitFor(Function() list.SelectedItems.Count = 1))
+            Assert.Equal(1, CInt(list.SelectedItems(0).Tag))
+            Assert.False(w.Member(Of Timer)("tmrPollSelect").Enabled)
         End Using
     End Sub
 
     <Fact>
     Public Sub PropertiesOpenTheDevicesEditor()
-        Using run As WizardRun = Enhanced("switch,sensor,pe,pir")
-            Dim editors As New List(Of String)
-            For address As Byte = 0 To 3
-                WizardRun.ClickItem(Devices(run), address)
-                run.Answer(Sub(f)
-                               editors.Add(f.GetType().Name)
-                               f.DialogResult = DialogResult.Cancel
-                           End Sub)
-                WizardRun.Raise(Devices(run), "OnDoubleClick", EventArgs.Empty)
-            Next
-            Assert.True(run.AllAnswered())
-            Assert.Equal({"dlgSwitch", "dlgSensor", "DlgPe", "dlgPIR"}, editors)
+        Using w As WizardHarness = Enhanced("switch,sensor,pe,pir")
+            Assert.Equal({"dlgSwitch", "dlgSensor", "DlgPe", "dlgPIR"}, {Editor(w, DEVICES, 0), Editor(w, DEVICES, 1), Editor(w, DEVICES, 2), Editor(w, DEVICES, 3)})
         End Using
     End Sub
 
     <Fact>
     Public Sub StatusShowsTheSensorsStatus()
-        Using run As WizardRun = Enhanced("switch,sensor")
-            WizardRun.ClickItem(Devices(run), 1)
-            run.Answer(DialogResult.OK)
+        Using w As WizardHarness = Enhanced("switch,sensor")
+            w.ClickItem(DEVICES, 1)
+            w.Answer(DialogResult.OK)
             ' Its group box is hidden: the button's Click handler runs.
-            WizardRun.Raise(run.Find(Of Button)("cmdStatus"), "OnClick", EventArgs.Empty)
-            Assert.True(run.AllAnswered())
+            WizardHarness.Raise(w.Find(Of Button)("cmdStatus"), "OnClick", EventArgs.Empty)
+            Assert.True(w.AllAnswered())
             ' The status register (0xC2) is read from the sensor before the dialog shows it.
-            Assert.Equal({"Status"}, run.Answered)
-            Assert.Equal(1, Sent(run, "A3A3C2"))
+            Assert.Equal({"Status"}, w.Titles)
+            Assert.Equal(1, Sent(w, "A3A3C2"))
         End Using
     End Sub
 
     <Fact>
     Public Sub FactoryResetReturnsTheDeviceToItsDefaults()
-        Using run As WizardRun = Enhanced("switch")
-            Dim current As TextBox = run.Find(Of TextBox)("txtCurrentProfile")
-            WizardRun.ClickItem(Devices(run), 0)
-            WizardRun.Click(run.Find(Of Button)("cmdSetProfile4"))
-            run.Answer(DialogResult.Yes)
-            Menu(run, "Factory Reset...")
-            Assert.Equal("Factory Reset", run.Answered.Single())
-            WizardRun.Click(run.Find(Of Button)("cmdGetProfile"))
-            Assert.Equal("Current Profile 1", current.Text)
+        Using w As WizardHarness = Enhanced("switch")
+            w.ClickItem(DEVICES, 0)
+            w.Click("cmdSetProfile4")
+            w.Answer(DialogResult.Yes)
+            Menu(w, "Factory Reset...")
+            Assert.Equal("Factory Reset", w.Titles.Single())
+            Assert.Equal("Current Profile 1", Profile(w))
         End Using
     End Sub
 
     <Fact>
     Public Sub SetInhibitInhibitsTheDevicesAndResetInhibitReleasesThem()
-        Using run As WizardRun = Enhanced("switch")
+        Using w As WizardHarness = Enhanced("switch")
             ' Reset inhibit sends the release (0xA1) only while a device answers that it is inhibited.
-            Dim released As Integer = Sent(run, "A3C5A1")
-            Menu(run, "Reset Inhibit")
-            Assert.Equal(released, Sent(run, "A3C5A1"))
-            Menu(run, "Set inhibit")
-            Menu(run, "Reset Inhibit")
-            Assert.Equal(released + 1, Sent(run, "A3C5A1"))
-            Menu(run, "Reset Inhibit")
-            Assert.Equal(released + 1, Sent(run, "A3C5A1"))
+            Dim released As Integer = Sent(w, "A3C5A1")
+            Menu(w, "Reset Inhibit")
+            Assert.Equal(released, Sent(w, "A3C5A1"))
+            Menu(w, "Set inhibit")
+            Menu(w, "Reset Inhibit")
+            Assert.Equal(released + 1, Sent(w, "A3C5A1"))
+            Menu(w, "Reset Inhibit")
+            Assert.Equal(released + 1, Sent(w, "A3C5A1"))
         End Using
     End Sub
 
     <Fact>
     Public Sub AdvancedReadsTheDevicesDtrAndAdvancedValue()
-        Using run As WizardRun = Enhanced("switch")
+        Using w As WizardHarness = Enhanced("switch")
             Dim dtr As String = Nothing, value As String = Nothing
-            WizardRun.ClickItem(Devices(run), 0)
-            run.Answer(Sub(f)
-                           ' Reading the legacy mode leaves 53, the advanced variable's op code, in DTR.
-                           CType(f.Controls.Find("cmdReadlegacy", True)(0), Button).PerformClick()
-                           CType(f.Controls.Find("cmdRead", True)(0), Button).PerformClick()
-                           CType(f.Controls.Find("cmdReadAdvancedValue", True)(0), Button).PerformClick()
-                           dtr = f.Controls.Find("txtCurrentValue", True)(0).Text
-                           value = f.Controls.Find("txtAdvanceValue", True)(0).Text
-                           CType(f.Controls.Find("cmdClose", True)(0), Button).PerformClick()
-                       End Sub)
-            Menu(run, "Advanced...")
-            Assert.True(run.AllAnswered())
+            w.ClickItem(DEVICES, 0)
+            w.Answer(Sub(f)
+                         ' Reading the legacy mode leaves 53, the advanced variable's op code, in DTR.
+                         CType(f.Controls.Find("cmdReadlegacy", True)(0), Button).PerformClick()
+                         CType(f.Controls.Find("cmdRead", True)(0), Button).PerformClick()
+                         CType(f.Controls.Find("cmdReadAdvancedValue", True)(0), Button).PerformClick()
+                         dtr = f.Controls.Find("txtCurrentValue", True)(0).Text
+                         value = f.Controls.Find("txtAdvanceValue", True)(0).Text
+                         CType(f.Controls.Find("cmdClose", True)(0), Button).PerformClick()
+                     End Sub)
+            Menu(w, "Advanced...")
+            Assert.True(w.AllAnswered())
             Assert.Equal("53", dtr)
             Assert.Equal("0", value)
         End Using
     End Sub
+
     ''' <summary>The DALI frames the stand-in got (config, address byte, data; hex), in order.</summary>
-    Private Shared Function Frames(ByVal run As WizardRun) As String
-        Return String.Join(" ", Regex.Matches(run.Output, "TCP \$0001300100([0-9A-F]{6})").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
+    Private Shared Function Frames(ByVal w As WizardHarness) As String
+        Return String.Join(" ", Regex.Matches(w.Output, "TCP \$0001300100([0-9A-F]{6})").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
     End Function
 
     <Fact>
     Public Sub QuickConfigurationWritesTheSensorsSettings()
-        WizardRun.Settings("ShowQuickConfig") = "True"
+        WizardHarness.Settings("ShowQuickConfig") = "True"
         Try
-            Using run As WizardRun = Enhanced("switch,sensor")
-                WizardRun.ClickItem(Devices(run), 1)
-                Menu(run, "Last On")
+            Using w As WizardHarness = Enhanced("switch,sensor", nextStart:=True)
+                w.ClickItem(DEVICES, 1)
+                Menu(w, "Last On")
                 ' Last on and triggered by others (sensor op codes 0xB2, 0xB0) set to 0 in sensor 1.
-                Assert.Contains("A3A300 A3C303 A3C5B2 83FFDE A3A300 A3C303 A3C5B0 83FFDE", Frames(run))
+                Assert.Contains("A3A300 A3C303 A3C5B2 83FFDE A3A300 A3C303 A3C5B0 83FFDE", Frames(w))
             End Using
         Finally
-            WizardRun.Settings("ShowQuickConfig") = "False"
+            WizardHarness.Settings("ShowQuickConfig") = "False"
         End Try
     End Sub
 
     <Fact>
     Public Sub TheDisplayStyleChosenIsTheOneTheNextStartShows()
-        Using run As New WizardRun()
-            run.GoToPage(PAGE_ENHANCED)
-            Menu(run, "Device Type")
+        Using w As New WizardHarness()
+            w.GoToPage(WizardHarness.PAGE_ENHANCED)
+            Menu(w, "Device Type")
         End Using
-        Using run As New WizardRun()
-            Assert.True(WizardRun.MenuItem(Devices(run), "Device Type").Checked)
-            Assert.False(WizardRun.MenuItem(Devices(run), "None").Checked)
-            Menu(run, "None")
+        Using w As New WizardHarness(nextStart:=True)
+            Dim list As ListView = w.Find(Of ListView)(DEVICES)
+            Assert.True(WizardHarness.MenuItem(list, "Device Type").Checked)
+            Assert.False(WizardHarness.MenuItem(list, "None").Checked)
+            Menu(w, "None")
         End Using
     End Sub
 
     <Fact>
     Public Sub ClearFileEmptiesTheDeviceLists()
-        Using run As WizardRun = Enhanced("switch")
-            Dim inhibits As Integer = Sent(run, "A3C5A0")
-            Menu(run, "Clear File...")
-            Assert.Empty(Devices(run).Items)
-            Assert.Equal(inhibits, Sent(run, "A3C5A0"))
+        Using w As WizardHarness = Enhanced("switch")
+            Dim inhibits As Integer = Sent(w, "A3C5A0")
+            Menu(w, "Clear File...")
+            Assert.Empty(w.Items(DEVICES))
+            Assert.Equal(inhibits, Sent(w, "A3C5A0"))
         End Using
     End Sub
 
     <Fact>
     Public Sub VerifyQueriesEveryListedDeviceAgain()
-        Using run As WizardRun = Enhanced("switch,sensor")
-            run.GoToPage(PAGE_ANALYZE)
-            Dim listed As ListView = run.Find(Of ListView)("lvwDevicesEnhanced")
-            Dim queries As Integer = Sent(run, "A3C599")
-            run.Answer(DialogResult.OK)
+        Using w As WizardHarness = Enhanced("switch,sensor")
+            w.GoToPage(WizardHarness.PAGE_ANALYZE)
+            Dim queries As Integer = Sent(w, "A3C599")
+            w.Answer(DialogResult.OK)
             ' The Verify button is hidden: its Click handler runs.
-            WizardRun.Raise(run.Find(Of Button)("butReplaceEnhanced"), "OnClick", EventArgs.Empty)
-            Assert.Equal({"Verify"}, run.Answered)
+            WizardHarness.Raise(w.Find(Of Button)("butReplaceEnhanced"), "OnClick", EventArgs.Empty)
+            Assert.Equal({"Verify"}, w.Titles)
             ' Each device's type (op code 0x99) is read again, and both pass.
-            Assert.Equal(queries + 2, Sent(run, "A3C599"))
-            Assert.All(listed.Items.Cast(Of ListViewItem)(), Sub(i) Assert.Equal(Drawing.Color.Black, i.ForeColor))
+            Assert.Equal(queries + 2, Sent(w, "A3C599"))
+            Assert.All(w.Find(Of ListView)(LISTED).Items.Cast(Of ListViewItem)(), Sub(i) Assert.Equal(Drawing.Color.Black, i.ForeColor))
         End Using
     End Sub
 
     <Fact>
     Public Sub TheAnalyzePagesListOpensAndIdentifiesItsOwnSelection()
-        Using run As WizardRun = Enhanced("switch,pir")
-            Dim editors As New List(Of String)
-            WizardRun.ClickItem(Devices(run), 0)
-            run.GoToPage(PAGE_ANALYZE)
-            Dim listed As ListView = run.Find(Of ListView)("lvwDevicesEnhanced")
-            WizardRun.MenuItem(listed, "Enabled").PerformClick()     ' enhanced identify
-            WizardRun.ClickItem(listed, 1)
-            run.Answer(Sub(f)
-                           editors.Add(f.GetType().Name)
-                           f.DialogResult = DialogResult.Cancel
-                       End Sub)
-            WizardRun.Raise(listed, "OnDoubleClick", EventArgs.Empty)
-            Assert.True(run.AllAnswered())
-            Assert.Equal({"dlgPIR"}, editors)
+        Using w As WizardHarness = Enhanced("switch,pir")
+            w.ClickItem(DEVICES, 0)
+            w.GoToPage(WizardHarness.PAGE_ANALYZE)
+            Dim list As ListView = w.Find(Of ListView)(LISTED)
+            WizardHarness.MenuItem(list, "Enabled").PerformClick()     ' enhanced identify
+            Assert.Equal("dlgPIR", Editor(w, LISTED, 1))
 
-            listed.Items.Cast(Of ListViewItem)().First(Function(i) CInt(i.Tag) = 0).Focused = True
-            WizardRun.Raise(listed, "OnKeyUp", New KeyEventArgs(Keys.Up))
-            Assert.True(WizardRun.WaitFor(Function() run.Output.Contains("enhanced device 0 identifies")))
+            list.Items.Cast(Of ListViewItem)().First(Function(i) CInt(i.Tag) = 0).Focused = True
+            WizardHarness.Raise(list, "OnKeyUp", New KeyEventArgs(Keys.Up))
+            Assert.True(Identifies(w, 0))
         End Using
     End Sub
+
     <Fact>
     Public Sub DoNotShowTheWelcomePageIsKeptWhenThePageIsLeft()
         Try
-            Using run As New WizardRun()
-                WizardRun.Raise(run.Find(Of Control)("wizWelcome").Controls.OfType(Of CheckBox)().Single(), "OnClick", EventArgs.Empty)
-                run.GoToPage(1)
-                Assert.Equal(False, WizardRun.Settings("ShowWelcome"))
+            Using w As New WizardHarness()
+                WizardHarness.Raise(w.Find(Of Control)("wizWelcome").Controls.OfType(Of CheckBox)().Single(), "OnClick", EventArgs.Empty)
+                w.GoToPage(1)
+                Assert.Equal(False, WizardHarness.Settings("ShowWelcome"))
             End Using
             ' The next start opens on the Communications page.
-            Using run As New WizardRun()
-                Assert.Equal(2, run.Wizard.PageIndex)
+            Using w As New WizardHarness(nextStart:=True)
+                Assert.Equal(WizardHarness.PAGE_COMMUNICATIONS, w.Wizard.PageIndex)
             End Using
         Finally
-            WizardRun.Settings("ShowWelcome") = True
+            WizardHarness.Settings("ShowWelcome") = True
         End Try
     End Sub
 End Class

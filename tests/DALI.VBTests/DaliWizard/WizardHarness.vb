@@ -1,4 +1,5 @@
 Imports System.Collections.Generic
+Imports System.Configuration
 Imports System.Diagnostics
 Imports System.IO
 Imports System.Linq
@@ -20,10 +21,12 @@ Friend NotInheritable Class WizardHarness
     Public Const PAGE_COMMUNICATIONS As Integer = 2
     Public Const PAGE_ANALYZE As Integer = 3
     Public Const PAGE_ADDRESSING As Integer = 4
+    Public Const PAGE_CONFIGURE As Integer = 5
+    Public Const PAGE_ENHANCED As Integer = 6
 
     Public ReadOnly Main As DaliWizard.frmMain
     Public ReadOnly Wizard As WizardForm
-    ''' <summary>The text of every dialog answered, in order.</summary>
+    ''' <summary>The text of every dialog answered, in order: its title, ": ", what it shows.</summary>
     Public ReadOnly Dialogs As New List(Of String)()
     ReadOnly m_Line As Process
     ReadOnly m_Output As New StringBuilder()
@@ -32,7 +35,11 @@ Friend NotInheritable Class WizardHarness
     ReadOnly m_Timer As New System.Windows.Forms.Timer With {.Interval = 50}
 
     ''' <param name="line">the stand-in's options after its address, e.g. "--devices 4 --new 2"</param>
-    Public Sub New(Optional ByVal line As String = "--devices 4")
+    ''' <param name="nextStart">
+    ''' start from the settings the runs before saved, as the program's next start does; else from
+    ''' the settings' defaults, as its first start does
+    ''' </param>
+    Public Sub New(Optional ByVal line As String = "--devices 4", Optional ByVal nextStart As Boolean = False)
         Dim exe As String = Path.Combine(Path.GetDirectoryName(GetType(WizardHarness).Assembly.Location), "LineController.exe")
         Dim psi As New ProcessStartInfo("mono", """" & exe & """ --ip 127.0.0.2 --id 1 " & line) With {
             .UseShellExecute = False, .RedirectStandardOutput = True}
@@ -48,10 +55,11 @@ Friend NotInheritable Class WizardHarness
             m_Line.Kill()
             Throw New InvalidOperationException("The line controller stand-in did not start: " & Output)
         End If
-        ' Each run starts from the settings' defaults, as the program's first start does.
-        For Each p As Configuration.SettingsProperty In Settings.Properties
-            Settings(p.Name) = Convert.ChangeType(p.DefaultValue, p.PropertyType)
-        Next
+        If Not nextStart Then
+            For Each p As SettingsProperty In Settings.Properties
+                Settings(p.Name) = Convert.ChangeType(p.DefaultValue, p.PropertyType)
+            Next
+        End If
         AddHandler m_Timer.Tick, AddressOf AnswerDialog
         m_Timer.Start()
         Main = New DaliWizard.frmMain()
@@ -60,10 +68,29 @@ Friend NotInheritable Class WizardHarness
         Wizard = Find(Of WizardForm)("DaliWizard")
     End Sub
 
+    ''' <summary>A run brought to where a test starts by the steps (connect, scan …); disposed if they fail.</summary>
+    Public Shared Function Ready(ByVal line As String, ByVal steps As Action(Of WizardHarness), Optional ByVal nextStart As Boolean = False) As WizardHarness
+        Dim w As New WizardHarness(line, nextStart)
+        Try
+            steps(w)
+        Catch
+            w.Dispose()
+            Throw
+        End Try
+        Return w
+    End Function
+
     ''' <summary>The dialogs answered so far, one text.</summary>
     Public ReadOnly Property Said As String
         Get
             Return String.Join(" | ", Dialogs)
+        End Get
+    End Property
+
+    ''' <summary>The titles of the dialogs answered so far.</summary>
+    Public ReadOnly Property Titles As String()
+        Get
+            Return Dialogs.Select(Function(d) d.Substring(0, d.IndexOf(": "))).ToArray()
         End Get
     End Property
 
@@ -95,10 +122,24 @@ Friend NotInheritable Class WizardHarness
         Return CType(GetType(DaliWizard.frmMain).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Main), T)
     End Function
 
-    ''' <summary>The wizard's My.Settings (late bound: Settings("FastScan"), Settings.Reload() …).</summary>
-    Public Shared ReadOnly Property Settings As Object
+    ''' <summary>The item of a control's context menu (or its submenus) with this text.</summary>
+    Public Shared Function MenuItem(ByVal owner As Control, ByVal text As String) As MenuItem
+        Dim items As New Stack(Of MenuItem)(owner.ContextMenu.MenuItems.Cast(Of MenuItem)())
+        While items.Count > 0
+            Dim item As MenuItem = items.Pop()
+            If item.Text = text Then Return item
+            For Each child As MenuItem In item.MenuItems
+                items.Push(child)
+            Next
+        End While
+        Throw New ArgumentException("no menu item " & text)
+    End Function
+
+    ''' <summary>The wizard's My.Settings: Settings("FastScan"), Settings.Reload() …</summary>
+    Public Shared ReadOnly Property Settings As ApplicationSettingsBase
         Get
-            Return GetType(DaliWizard.frmMain).Assembly.GetType("DaliWizard.My.MySettings").GetProperty("Default").GetValue(Nothing)
+            Return CType(GetType(DaliWizard.frmMain).Assembly.GetType("DaliWizard.My.MySettings") _
+                .GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
         End Get
     End Property
 
@@ -112,6 +153,22 @@ Friend NotInheritable Class WizardHarness
     Public Sub Click(ByVal name As String)
         Find(Of Button)(name).PerformClick()
         Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' Runs the action with Ctrl held: Mono's X11 keyboard, which Control.ModifierKeys reads, marks
+    ''' the Ctrl key down (VK_CONTROL) as a key press from the X server would.
+    ''' </summary>
+    Public Shared Sub HoldingCtrl(ByVal act As Action)
+        Dim keyboard As Object = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11") _
+            .GetField("Keyboard", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim keys As Byte() = CType(keyboard.GetType().GetField("key_state_table", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(keyboard), Byte())
+        keys(&H11) = &H80
+        Try
+            act()
+        Finally
+            keys(&H11) = 0
+        End Try
     End Sub
 
     ''' <summary>Queues the answer to the next modal dialog; the action gets the dialog and closes it.</summary>
@@ -131,6 +188,26 @@ Friend NotInheritable Class WizardHarness
                    f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
                End Sub)
     End Sub
+
+    ''' <summary>
+    ''' The answer to one of the program's dialogs: each named control set to the value after it
+    ''' (a slider's level, a list's index, a box's text), then its OK button.
+    ''' </summary>
+    Public Shared Function OK(ByVal ParamArray values As Object()) As Action(Of Form)
+        Return Sub(f)
+                   For i As Integer = 0 To values.Length - 1 Step 2
+                       Dim c As Control = f.Controls.Find(CStr(values(i)), True)(0)
+                       If TypeOf c Is TrackBar Then
+                           CType(c, TrackBar).Value = CInt(values(i + 1))
+                       ElseIf TypeOf c Is ListBox Then
+                           CType(c, ListBox).SelectedIndex = CInt(values(i + 1))
+                       Else
+                           c.Text = CStr(values(i + 1))
+                       End If
+                   Next
+                   CType(f.Controls.Find("butOK", True)(0), Button).PerformClick()
+               End Sub
+    End Function
 
     ''' <summary>
     ''' Clicks the button with the answers to its dialogs queued in order: a DialogResult, the text
@@ -202,11 +279,11 @@ Friend NotInheritable Class WizardHarness
     End Sub
 
     ''' <summary>
-    ''' Analyze (on the tab shown): the Scan Options dialog answered with addresses 0 to last,
-    ''' serial numbers read; returns when the scan's closing message was answered.
+    ''' A scan of addresses 0 to last, serial numbers read, through the Scan Options dialog: the
+    ''' Analyze page's Scan (the tab shown), whose closing message is answered, or the Configure
+    ''' page's Refresh (control gear). Returns when the scan has ended.
     ''' </summary>
-    Public Sub Scan(Optional ByVal last As Integer = 3)
-        GoToPage(PAGE_ANALYZE)
+    Public Sub Scan(Optional ByVal last As Integer = 3, Optional ByVal button As String = "butScan")
         Dim options As Action(Of Form) = Sub(f)
                                              CType(f.Controls.Find("optScanRange", True)(0), RadioButton).Checked = True
                                              CType(f.Controls.Find("nudStartAddress", True)(0), NumericUpDown).Value = 0
@@ -215,7 +292,16 @@ Friend NotInheritable Class WizardHarness
                                              CType(f.Controls.Find("chkSerialNum", True)(0), CheckBox).Checked = True
                                              f.DialogResult = DialogResult.OK
                                          End Sub
-        If Not Job("butScan", options, DialogResult.OK) Then Throw New TimeoutException("scan: " & Said)
+        Dim answers As Object() = {options}
+        If button = "butScan" Then
+            GoToPage(PAGE_ANALYZE)
+            ' The Analyze page reports what it found.
+            answers = {options, DialogResult.OK}
+        End If
+        Dim scanning As Func(Of String, Boolean) = Function(t) Member(Of System.Windows.Forms.Timer)(t).Enabled
+        If Not Job(button, answers) OrElse Not WaitFor(Function() Not scanning("tmrConfig") AndAlso Not scanning("tmrScan"), 20000) Then
+            Throw New TimeoutException("scan: " & Said)
+        End If
     End Sub
 
     ''' <summary>The list's items: address, then the text of each column.</summary>
