@@ -1,7 +1,7 @@
 namespace BMDALI_Manager.Properties {
     
     
-    internal sealed partial class Settings : global::System.Configuration.ApplicationSettingsBase {
+    internal sealed partial class Settings : global::Dali.Common.DaliSettings {
         
         public Settings() {
         }

@@ -5,7 +5,7 @@ namespace Controllers.Properties {
     /// The order (a Dynamic LINQ order string) of the controller and group lists for each column
     /// that can be clicked, and the current order of each list, kept between runs.
     /// </summary>
-    internal sealed partial class Settings : global::System.Configuration.ApplicationSettingsBase {
+    internal sealed partial class Settings : global::Dali.Common.DaliSettings {
         
         public Settings() {
         }
