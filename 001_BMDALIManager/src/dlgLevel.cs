@@ -4,7 +4,8 @@ using System.Windows.Forms;
 namespace BMDALI_Manager
 {
 	/// <summary>
-	/// Asks for the building level to search on (mnuSearchLevel_Click). OK leaves it in m_Level.
+	/// Asks for the building level to search on (mnuSearchLevel_Click), as the list shows it.
+	/// OK leaves it in m_Level as the search sends it: the level plus 20 (UpdateDetails).
 	/// </summary>
 	public class dlgLevel : System.Windows.Forms.Form
 	{
@@ -31,7 +32,7 @@ namespace BMDALI_Manager
 			this.lblLevel.Size = new System.Drawing.Size(60, 16);
 			this.lblLevel.Text = "Level:";
 			this.nudLevel.Location = new System.Drawing.Point(80, 14);
-			this.nudLevel.Maximum = 255;
+			this.nudLevel.Maximum = 235;
 			this.nudLevel.Name = "nudLevel";
 			this.nudLevel.Size = new System.Drawing.Size(64, 20);
 			this.cmdOK.DialogResult = System.Windows.Forms.DialogResult.OK;
@@ -62,7 +63,7 @@ namespace BMDALI_Manager
 
 		private void cmdOK_Click(object sender, System.EventArgs e)
 		{
-			m_Level = (int)nudLevel.Value;
+			m_Level = (int)nudLevel.Value + 20;
 		}
 	}
 }

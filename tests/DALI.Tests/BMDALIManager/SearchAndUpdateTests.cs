@@ -27,17 +27,58 @@ namespace DALI.Tests.BMDALIManager
             return Array.ConvertAll(columns, c => item.SubItems[c].Text);
         }
 
-        [Fact]
-        public void SearchListsTheController()
+        /// <summary>The listener closes 4 s after the last datagram; the next search binds afresh.</summary>
+        static void WaitForListenerEnd(frmMain form)
         {
-            using (new LineControllerStub("127.0.0.2", 5))
+            Thread poll = form.Get<Thread>("m_PollThread");
+            ManagerForm.WaitFor(() => !poll.IsAlive, 6000);
+        }
+
+        /// <summary>Search → Controllers on level…, typing the level into dlgLevel as the list shows it.</summary>
+        static void SearchOnLevel(frmMain form, int level)
+        {
+            EventHandler answer = null;
+            answer = (s, e) =>
+            {
+                foreach (Form open in Application.OpenForms)
+                {
+                    if (open is dlgLevel)
+                    {
+                        Application.Idle -= answer;
+                        ((NumericUpDown)open.Controls["nudLevel"]).Value = level;
+                        ((Button)open.Controls["cmdOK"]).PerformClick();
+                        return;
+                    }
+                }
+            };
+            Application.Idle += answer;
+            form.Get<MenuItem>("mnuSearchLevel").PerformClick();
+        }
+
+        [Fact]
+        public void SearchListsTheControllersAndTheLevelSearchThoseOnThatLevel()
+        {
+            using (new LineControllerStub("127.0.0.2", 1))
+            using (new LineControllerStub("127.0.0.3", 7, 4, "--alarms", "2", "--level", "3"))
             using (frmMain form = Start())
             {
                 form.Get<MenuItem>("mnuSearchAll").PerformClick();
-                WaitForRows(form, 1);
+                WaitForRows(form, 2);
+                ListViewItem[] rows = new ListViewItem[2];
+                form.List().Items.CopyTo(rows, 0);
+                Array.Sort(rows, (a, b) => string.CompareOrdinal(a.SubItems[4].Text, b.SubItems[4].Text));
+                Assert.Equal(new[] { "127.000.000.002", "1", "DCBM stand-in", "Run", "0" }, Cells(rows[0], 4, 8, 9, 2, 11));
+                Assert.Equal(new[] { "127.000.000.003", "7", "3" }, Cells(rows[1], 4, 8, 11));
 
-                Assert.Single(form.List().Items);
-                Assert.Equal(new[] { "127.000.000.002", "5", "DCBM stand-in", "Run" }, Cells(form.List().Items[0], 4, 8, 9, 2));
+                foreach (int[] levelAndId in new[] { new[] { 3, 7 }, new[] { 0, 1 } })
+                {
+                    WaitForListenerEnd(form);
+                    SearchOnLevel(form, levelAndId[0]);
+                    WaitForRows(form, 1);
+                    ManagerForm.WaitFor(() => form.List().Items.Count > 1, 1000);
+                    Assert.Single(form.List().Items);
+                    Assert.Equal(levelAndId[1].ToString(), form.List().Items[0].SubItems[8].Text);
+                }
             }
         }
 
@@ -69,9 +110,7 @@ namespace DALI.Tests.BMDALIManager
                 form.Get<Button>("cmdUpdate").PerformClick();
                 Assert.True(controller.WaitFor("configuration written"), controller.Output);
 
-                // The listener closes 4 s after the last datagram; the next search binds afresh.
-                Thread poll = form.Get<Thread>("m_PollThread");
-                ManagerForm.WaitFor(() => !poll.IsAlive, 6000);
+                WaitForListenerEnd(form);
 
                 form.Get<MenuItem>("mnuSearchAll").PerformClick();
                 WaitForRows(form, 1);
