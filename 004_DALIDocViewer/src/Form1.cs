@@ -998,8 +998,7 @@ namespace DALIDocViewer
             Point pt;
             pt = new Point();
             pt.X = ptMouse.X;
-            // ptMouse arrives from panelFrame_MouseMove, which has already added m_Offset once.
-            pt.Y = ptMouse.Y + m_Offset;  // Offset for title line..
+            pt.Y = ptMouse.Y;
 
             aButton = myPage.Buttons[m_CurrentButton];
             if(aButton.Enabled == true)

@@ -47,20 +47,33 @@ namespace DALI.Tests.DocViewer
         [Fact]
         public void CommandButtonAndHotZoneBroadcastTheirCommandAndAHeldZoneRepeats()
         {
+            // With a title offset of 30 the hot zone (layout Y 0 to 144) lies at panel Y -30 to 114.
             using (Broadcasts line = new Broadcasts(1235))
-            using (Viewer v = new Viewer())
+            using (Viewer v = new Viewer(edit: xml => xml.Replace("<Offset>0</Offset>", "<Offset>30</Offset>")))
             {
                 v.Button(2).PerformClick();
                 Assert.Equal(AllOn, line.Next());
 
-                v.Call("panelFrame_MouseDown", new MouseEventArgs(MouseButtons.Left, 1, 100, 80, 0));
+                v.Call("panelFrame_MouseDown", new MouseEventArgs(MouseButtons.Left, 1, 100, 10, 0));
                 Assert.Equal(Scene, line.Next());
                 Timer repeat = v.Get<Timer>("tmrLongDown");
                 Assert.True(repeat.Enabled);
                 v.Call("tmrLongDown_Tick");
                 Assert.Equal(Scene, line.Next());
                 Assert.Equal(200, repeat.Interval);
-                v.Call("panelFrame_MouseUp", new MouseEventArgs(MouseButtons.Left, 1, 100, 80, 0));
+
+                // Held and moved 90 px down, still inside the zone: it keeps repeating.
+                v.Call("panelFrame_MouseMove", new MouseEventArgs(MouseButtons.Left, 0, 100, 100, 0));
+                Assert.True(repeat.Enabled);
+                v.Call("tmrLongDown_Tick");
+                Assert.Equal(Scene, line.Next());
+                // Moved out of it: the repeat stops.
+                v.Call("panelFrame_MouseMove", new MouseEventArgs(MouseButtons.Left, 0, 100, 120, 0));
+                Assert.False(repeat.Enabled);
+
+                v.Call("panelFrame_MouseDown", new MouseEventArgs(MouseButtons.Left, 1, 100, 10, 0));
+                Assert.Equal(Scene, line.Next());
+                v.Call("panelFrame_MouseUp", new MouseEventArgs(MouseButtons.Left, 1, 100, 10, 0));
                 Assert.False(repeat.Enabled);
             }
         }
