@@ -22,7 +22,7 @@ namespace Dali.Logic
         /// <summary>Imports the controller of an Access database, replacing what was stored for it.</summary>
         public bool Import(string mdbPath)
         {
-            return Run(mdbPath, db =>
+            return Run(() => mdbPath, db =>
             {
                 ControllerInfo info = ReadProject(Path.GetFileName(mdbPath));
                 db.ControllerInfo.DeleteAllOnSubmit(db.ControllerInfo.Where(c => c.SiteId == info.SiteId && c.ControllerId == info.ControllerId));
@@ -34,13 +34,13 @@ namespace Dali.Logic
         /// <summary>Imports again the groups, timers, sequences and holidays of a stored controller.</summary>
         public bool ImportDetails(ControllerInfo cInfo)
         {
-            return Run(DatabasePath(cInfo), db => CopyDetails(db, cInfo.SiteId, cInfo.ControllerId));
+            return Run(() => DatabasePath(cInfo), db => CopyDetails(db, cInfo.SiteId, cInfo.ControllerId));
         }
 
         /// <summary>Writes a stored controller's timers, sequences and holidays into its Access database.</summary>
         public bool Export(ControllerInfo cInfo)
         {
-            return Run(DatabasePath(cInfo), db =>
+            return Run(() => DatabasePath(cInfo), db =>
             {
                 foreach (Timer t in db.Timer.Where(t => t.SiteId == cInfo.SiteId && t.ControllerId == cInfo.ControllerId))
                     m_DB.ExecuteSql("UPDATE Timer SET StartDate = ?, Duration = ?, Frequency = ?, Mask = ?, Style = ?, StartTime = ?, EndTime = ?, [Interval] = ? WHERE ID = ?",
@@ -57,11 +57,17 @@ namespace Dali.Logic
             return Path.Combine(DaliHelper.GetAccessDbFolder(), cInfo.Controllerdb.Trim());
         }
 
-        /// <summary>Opens the Access database, runs the copy and submits what it changed in DALIBuildings.</summary>
-        private bool Run(string mdbPath, Action<DALIBuildings> copy)
+        /// <summary>
+        /// Opens the Access database, runs the copy and submits what it changed in DALIBuildings.
+        /// A database that can't be named (no controller, or none stored for it) fails like one
+        /// that can't be opened.
+        /// </summary>
+        private bool Run(Func<string> databasePath, Action<DALIBuildings> copy)
         {
+            string mdbPath = null;
             try
             {
+                mdbPath = databasePath();
                 m_DB.Open(mdbPath);
                 using (DALIBuildings db = new DALIBuildings(DaliHelper.GetConnectionString()))
                 {

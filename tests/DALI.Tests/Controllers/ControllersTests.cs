@@ -356,15 +356,27 @@ namespace DALI.Tests.Controllers
                     Assert.Equal(new[] { "Warning: Path has been changed. Please do an 'Import'." }, dialogs.Messages);
                 }
 
-                // Import and Export of a controller of the tree.
+                // Import and Export of a controller of the tree, of a custom zone, and of a
+                // controller with no database stored: each ends, and the window comes back.
+                DALISQLHelper.DALISQL sql = new DALISQLHelper.DALISQL();
+                sql.Open(m_Main.Database.ConnectionString);
+                sql.InsertCustom(new DALISQLHelper.DALICustom { Name = "Hall", Description = string.Empty, List = "1:1", SiteID = 1 });
+                sql.Close();
+                DALIBuildings db = new DALIBuildings(m_Main.Database.ConnectionString);
+                db.ControllerInfo.Single(c => c.ControllerId == 5).Controllerdb = null;
+                db.SubmitChanges();
+                m_Main.Form.Dispose();
+                m_Main.Open();
+                foreach (string[] node in new[] { new[] { "SiteCode 1", "Level 001", "ID:001-Block 1" }, new[] { "SiteCode 1", "Custom", "Hall" }, new[] { "SiteCode 1", "Level 002", "ID:005-Block 1" } })
                 foreach (string handler in new[] { "importToolStripMenuItem_Click", "exportToolStripMenuItem_Click" })
                 {
-                    m_Main.RightClick("SiteCode 1", "Level 001", "ID:001-Block 1");
+                    m_Main.RightClick(node);
                     using (new Dialogs(Dialogs.Press(DialogResult.OK)))
                         m_Main.Click(handler);
                     string word = handler.StartsWith("import") ? "Import" : "Export";
-                    Assert.True(BMDALIManager.ManagerForm.WaitFor(() => m_Main.Status.StartsWith(word + " finished"), 10000));
+                    Assert.True(BMDALIManager.ManagerForm.WaitFor(() => m_Main.Status.StartsWith(word + " finished"), 10000), string.Join("/", node) + ": " + m_Main.Status);
                     Assert.Equal(word + " finished. No database " + word.ToLower() + "ed.", m_Main.Status);
+                    Assert.True(m_Main.Tree.Enabled && m_Main.Form.ControlBox);
                 }
             }
             finally
