@@ -319,9 +319,10 @@ namespace LineController
         }
 
         /// <summary>
-        /// The DALI bus frame: loop(1) type(2 hex, 83 answer expected, A3 none) address(2)
+        /// The DALI bus frame: loop(1) type(2 hex, 83 answer expected, A3 timeout) address(2)
         /// command(2) XOR(2) repeat(1). The reply holds header, data, spare at 13-15: 0x51 data,
-        /// 0x50 done, 0x52 no device answered, 0x53 collision (or a bad checksum, data 1).
+        /// 0x50 done, 0x52 no device answered, 0x53 collision (or a bad checksum, data 1). With
+        /// A3 the timeout is waited out: a gear's answer is reported, and no answer is "done".
         /// </summary>
         string DaliFrame(string p)
         {
@@ -338,15 +339,15 @@ namespace LineController
             else if (loop >= 0 && loop < Lines.Length)
             {
                 List<byte> answers = Lines[loop].Forward(address, command);
-                if ((type & 0x20) != 0)
-                    header = 0x50;
-                else if (answers.Distinct().Count() > 1)
+                if (answers.Distinct().Count() > 1)
                     header = 0x53;
                 else if (answers.Count > 0)
                 {
                     header = 0x51;
                     data = answers[0];
                 }
+                else if ((type & 0x20) != 0)
+                    header = 0x50;
             }
             return p.Substring(0, 1) + "00" + (char)header + (char)data + (char)0;
         }

@@ -241,6 +241,7 @@ Public Class ConfigureTests
             Assert.Equal(9, rows.Items.Count)
             Assert.Equal(9, Regex.Matches(w.Since(mark), "A3C101\S*\* -> [^\n]*\n[^\n]*(83|A3)03F").Count)
             Assert.Equal("Extended Version Number", rows.Items(8).Text)
+            Assert.Equal("1", rows.Items(8).SubItems(1).Text)              ' the gear's own, sent with config 163
             Assert.Equal("Battery Charge", rows.Items(0).Text)
             Assert.Equal("Empty (0)", rows.Items(0).SubItems(1).Text)
 
