@@ -463,8 +463,7 @@ namespace SensorEdit
             }
             catch (ArgumentException ex)
             {
-                // A list the editor has holds no entry for a value the device returned (an
-                // unprogrammed device holds zeros).
+                // A value the device returned that a box of the editor can't take.
                 MessageBox.Show("The device holds a setting this editor does not know: " + ex.Message);
             }
             finally

@@ -191,19 +191,13 @@ namespace SensorEdit
             return tag == null ? defaultValue : tag.TagValue;
         }
 
-        /// <summary>Selects the entry holding value; throws when no entry holds it.</summary>
+        /// <summary>
+        /// Selects the entry holding value; a value no entry holds (a device never written holds
+        /// 0) falls back as Select does.
+        /// </summary>
         public static void SetTagIndex(ComboBox cb, byte value)
         {
-            for (int i = 0; i < cb.Items.Count; i++)
-            {
-                ActionTag tag = cb.Items[i] as ActionTag;
-                if (tag != null && !tag.Extra && tag.TagValue == value)
-                {
-                    cb.SelectedIndex = i;
-                    return;
-                }
-            }
-            throw new ArgumentException("No entry of " + cb.Name + " holds " + value);
+            Select(cb, value);
         }
 
         public void SelectindexSetAction(ComboBox cb, byte value)

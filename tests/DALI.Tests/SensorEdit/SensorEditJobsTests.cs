@@ -221,6 +221,39 @@ namespace DALI.Tests
         }
 
         [Fact]
+        public void ReadOfANeverWrittenPIRAndSensorReadsAllProfilesAndOKWritesWhatTheEditorShows()
+        {
+            // Never written, a profile holds detection mode 0 (Disabled: on-mode "No action", 4)
+            // and on-mode 0, which no entry of the list holds. Profile 4 is written beforehand:
+            // presence (ignoring the light level) with on-mode 2, ARC level.
+            using (LineControllerStub stub = new LineControllerStub("127.0.0.2", 1, 1, "--enhanced", "pir,sensor"))
+            {
+                Comms comms = Connect(stub);
+                foreach (byte address in new byte[] { 0, 1 })
+                {
+                    comms.SensorModeWrite(address, true, 3, 2);
+                    comms.SensorMotionTurnOnWrite(address, 0x08);
+                    comms.SensorDetectionActionWrite(address, true, 3, 2);
+                    SensorMain main = Dialogs.Main(comms, new ECGs(), 0x206);
+                    main.ShortAddress = address;
+                    Dialogs.Run(address == 0 ? (Action)main.ShowPIR : main.ShowSensor,
+                        Dialogs.On<SensorDialog>(f => Dialogs.Click(f, "cmdRead")),
+                        Dialogs.On<SensorDialog>(f =>
+                        {
+                            Assert.Equal(SwitchConst.TEXT_CONFIG_DEVICE_ORIGINAL, Dialogs.Get<Label>(f, "txtSource").Text);
+                            SensorControl[] pir = Dialogs.Get<SensorControl[]>(f, "m_Pir");
+                            Assert.Equal(new byte[] { 4, 4, 4, 2 }, pir.Select(p => UIHelper.GetTagValue(Dialogs.Get<ComboBox>(p, "cbSensorOnMode"), 0)));
+                            Dialogs.Get<ComboBox>(pir[0], "cbSensorTarget1").SelectedIndex = 2;
+                            Dialogs.Click(f, "cmdOK");
+                        }));
+                    Assert.Equal(4, comms.SensorDetectionActionRead(address, true, 0));
+                    Assert.Equal(2, comms.SensorDetectionActionRead(address, true, 3));
+                }
+                comms.Disconnect();
+            }
+        }
+
+        [Fact]
         public void TheLightLevelEditorReadsTheLiveLuxAndWritesItsOwnTargets()
         {
             using (LineControllerStub stub = new LineControllerStub("127.0.0.2", 1, 1, "--enhanced", "pe"))
