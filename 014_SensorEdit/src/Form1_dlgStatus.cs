@@ -628,6 +628,7 @@ namespace SensorEdit
         private void cmdCancel_Click(object sender, EventArgs e)
         {
             this.Hide();
+            this.Close();
         }
         //-----------------------------------------
         private void cmOK_Click(object sender, EventArgs e)

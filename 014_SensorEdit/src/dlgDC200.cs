@@ -929,13 +929,14 @@ namespace SensorEdit
                     m_Pos = pbProgress.Maximum;
                     // Releases the inhibit taken in WriteToDevice, three times with 200 ms pauses
                     // on the UI thread. Hide then hands control back to the caller with the write
-                    // complete.
+                    // complete; Close ends the modal dialog with its owner enabled (Mono).
                     m_Cyvetia.InhibitReset();
                     System.Threading.Thread.Sleep(200);
                     m_Cyvetia.InhibitReset();
                     System.Threading.Thread.Sleep(200);
                     m_Cyvetia.InhibitReset();
                     this.Hide();
+                    this.Close();
                     break;
 
             }
@@ -982,6 +983,7 @@ namespace SensorEdit
             if (!IsAnylDirty())
             {
                 this.Hide();
+                this.Close();
             }
             WriteToDevice();
 
@@ -990,6 +992,7 @@ namespace SensorEdit
             if (!m_Cyvetia.IsConnected())
             {
                 this.Hide();
+                this.Close();
             }
             // Disabled so a second click can't restart a run in progress and reset m_Pos.
             cmdOK.Enabled = false;
@@ -1007,6 +1010,7 @@ namespace SensorEdit
             if (!m_Cyvetia.IsConnected())
             {
                 this.Hide();
+                this.Close();
             }
             cmdOK.Enabled = false;
             cmdSync.Enabled = false;

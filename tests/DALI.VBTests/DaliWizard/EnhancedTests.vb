@@ -1,4 +1,5 @@
 Imports System.Linq
+Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 
@@ -96,6 +97,60 @@ Public Class EnhancedTests
     Public Sub PropertiesOpenTheDevicesEditor()
         Using w As WizardHarness = Enhanced("switch,sensor,pe,pir")
             Assert.Equal({"dlgSwitch", "dlgSensor", "DlgPe", "dlgPIR"}, {Editor(w, DEVICES, 0), Editor(w, DEVICES, 1), Editor(w, DEVICES, 2), Editor(w, DEVICES, 3)})
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Opens the device's editor from the list, runs the steps on it inside its modal loop, and
+    ''' tells whether the wizard takes clicks again once the editor has ended.
+    ''' </summary>
+    Private Shared Function GoesOnAfter(ByVal w As WizardHarness, ByVal address As Byte, ByVal steps As Action(Of Form)) As Boolean
+        w.ClickItem(DEVICES, address)
+        w.Answer(Sub(f) f.BeginInvoke(Sub() steps(f)))
+        WizardHarness.Raise(w.Find(Of ListView)(DEVICES), "OnDoubleClick", EventArgs.Empty)
+        Assert.True(w.AllAnswered())
+        Return w.Main.Enabled
+    End Function
+
+    Private Shared Sub Press(ByVal parent As Control, ByVal button As String)
+        CType(parent.Controls.Find(button, True)(0), Button).PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' Ends the Advanced dialog of the editor's first profile (its m_Pe or m_Pir) with the button,
+    ''' then the editor; True when the editor took clicks again in between.
+    ''' </summary>
+    Private Shared Function EditorGoesOnAfterAdvanced(ByVal w As WizardHarness, ByVal editor As Form, ByVal profiles As String, ByVal button As String) As Boolean
+        Dim first As Control = CType(CType(editor.GetType().BaseType.GetField(profiles, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(editor), Array).GetValue(0), Control)
+        w.Answer(Sub(a) Press(a, button))
+        Press(first, "cmdAdvanced")
+        Dim goesOn As Boolean = editor.Enabled
+        editor.Enabled = True       ' a disabled editor takes no Close: the test fails, not hangs
+        editor.Close()
+        Return goesOn
+    End Function
+
+    <Fact>
+    Public Sub AfterAnEditorOrItsAdvancedDialogEndsTheWizardGoesOn()
+        Using w As WizardHarness = Enhanced("switch,switch4,pe,sensor")
+            For Each address As Byte In {0, 1}
+                ' OK after a change ends the editor once the write is done; Cancel ends it at once.
+                Assert.True(GoesOnAfter(w, address, Sub(f)
+                                                        CType(f.Controls.Find("cbSwitchTarget1", True)(0), ComboBox).SelectedIndex = 1
+                                                        Press(f, "cmdOK")
+                                                    End Sub))
+                Assert.True(GoesOnAfter(w, address, Sub(f) Press(f, "cmdClose")))
+            Next
+            For Each button As String In {"cmdOK", "cmdCancel"}
+                Dim editorGoesOn As Boolean
+                Assert.True(GoesOnAfter(w, 2, Sub(f) editorGoesOn = EditorGoesOnAfterAdvanced(w, f, "m_Pe", button)))
+                Assert.True(editorGoesOn, button)
+            Next
+            Dim sensorGoesOn As Boolean
+            Assert.True(GoesOnAfter(w, 3, Sub(f) sensorGoesOn = EditorGoesOnAfterAdvanced(w, f, "m_Pir", "cmdCancel")))
+            Assert.True(sensorGoesOn)
+            w.GoToPage(WizardHarness.PAGE_ANALYZE)
+            Assert.Equal(WizardHarness.PAGE_ANALYZE, w.Wizard.PageIndex)
         End Using
     End Sub
 
