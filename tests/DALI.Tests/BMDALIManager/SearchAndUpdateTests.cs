@@ -34,24 +34,34 @@ namespace DALI.Tests.BMDALIManager
             ManagerForm.WaitFor(() => !poll.IsAlive, 6000);
         }
 
-        /// <summary>Search → Controllers on level…, typing the level into dlgLevel as the list shows it.</summary>
-        static void SearchOnLevel(frmMain form, int level)
+        /// <summary>Answers the next T that opens, once, when the form's loop is idle.</summary>
+        static void Answer<T>(Action<T> fill) where T : Form
         {
             EventHandler answer = null;
             answer = (s, e) =>
             {
                 foreach (Form open in Application.OpenForms)
                 {
-                    if (open is dlgLevel)
+                    T dlg = open as T;
+                    if (dlg != null)
                     {
                         Application.Idle -= answer;
-                        ((NumericUpDown)open.Controls["nudLevel"]).Value = level;
-                        ((Button)open.Controls["cmdOK"]).PerformClick();
+                        fill(dlg);
                         return;
                     }
                 }
             };
             Application.Idle += answer;
+        }
+
+        /// <summary>Search → Controllers on level…, typing the level into dlgLevel as the list shows it.</summary>
+        static void SearchOnLevel(frmMain form, int level)
+        {
+            Answer<dlgLevel>(dlg =>
+            {
+                ((NumericUpDown)dlg.Controls["nudLevel"]).Value = level;
+                ((Button)dlg.Controls["cmdOK"]).PerformClick();
+            });
             form.Get<MenuItem>("mnuSearchLevel").PerformClick();
         }
 
@@ -126,24 +136,13 @@ namespace DALI.Tests.BMDALIManager
             using (new LineControllerStub("127.0.0.3", 9))
             using (frmMain form = Start())
             {
-                EventHandler answer = null;
-                answer = (s, e) =>
+                Answer<dlgSearchRange>(dlg =>
                 {
-                    foreach (Form open in Application.OpenForms)
-                    {
-                        dlgSearchRange dlg = open as dlgSearchRange;
-                        if (dlg != null)
-                        {
-                            Application.Idle -= answer;
-                            dlg.Base = "127.0.0";
-                            dlg.Start = 2;
-                            dlg.End = 3;
-                            dlg.DialogResult = DialogResult.OK;
-                            return;
-                        }
-                    }
-                };
-                Application.Idle += answer;
+                    dlg.Base = "127.0.0";
+                    dlg.Start = 2;
+                    dlg.End = 3;
+                    dlg.DialogResult = DialogResult.OK;
+                });
                 form.Get<MenuItem>("mnuSearchAddress").PerformClick();
                 WaitForRows(form, 1);
 

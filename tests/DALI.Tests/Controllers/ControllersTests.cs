@@ -176,8 +176,8 @@ namespace DALI.Tests.Controllers
             Assert.Equal(shown, got);
         }
 
-        [Fact]
-        public void PropertiesKeepTheLayoutOfEachSiteLevelControllerGroupAndZone()
+        /// <summary>Custom zone "Hall" (controller 1 of site 1) stored, then the window opened again to show it.</summary>
+        void AddZoneHallAndReopen()
         {
             DALISQLHelper.DALISQL sql = new DALISQLHelper.DALISQL();
             sql.Open(m_Main.Database.ConnectionString);
@@ -185,6 +185,12 @@ namespace DALI.Tests.Controllers
             sql.Close();
             m_Main.Form.Dispose();
             m_Main.Open();
+        }
+
+        [Fact]
+        public void PropertiesKeepTheLayoutOfEachSiteLevelControllerGroupAndZone()
+        {
+            AddZoneHallAndReopen();
 
             foreach (string[] node in new[] { new[] { "SiteCode 1" }, new[] { "SiteCode 1", "Level 002" }, new[] { "SiteCode 1", "Level 001", "ID:001-Block 1" },
                 new[] { "SiteCode 1", "Level 001", "ID:001-Block 1", "GRP:GA02-Corridor" }, new[] { "SiteCode 1", "Custom", "Hall" } })
@@ -358,15 +364,10 @@ namespace DALI.Tests.Controllers
 
                 // Import and Export of a controller of the tree, of a custom zone, and of a
                 // controller with no database stored: each ends, and the window comes back.
-                DALISQLHelper.DALISQL sql = new DALISQLHelper.DALISQL();
-                sql.Open(m_Main.Database.ConnectionString);
-                sql.InsertCustom(new DALISQLHelper.DALICustom { Name = "Hall", Description = string.Empty, List = "1:1", SiteID = 1 });
-                sql.Close();
                 DALIBuildings db = new DALIBuildings(m_Main.Database.ConnectionString);
                 db.ControllerInfo.Single(c => c.ControllerId == 5).Controllerdb = null;
                 db.SubmitChanges();
-                m_Main.Form.Dispose();
-                m_Main.Open();
+                AddZoneHallAndReopen();
                 foreach (string[] node in new[] { new[] { "SiteCode 1", "Level 001", "ID:001-Block 1" }, new[] { "SiteCode 1", "Custom", "Hall" }, new[] { "SiteCode 1", "Level 002", "ID:005-Block 1" } })
                 foreach (string handler in new[] { "importToolStripMenuItem_Click", "exportToolStripMenuItem_Click" })
                 {

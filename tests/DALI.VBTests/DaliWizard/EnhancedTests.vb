@@ -48,16 +48,21 @@ Public Class EnhancedTests
         Return WizardHarness.WaitFor(Function() w.Output.Contains("enhanced device " & address & " identifies"))
     End Function
 
+    ''' <summary>A double click on the list's device at this address; the editor it opens gets the answer.</summary>
+    Private Shared Sub OpenEditor(ByVal w As WizardHarness, ByVal list As String, ByVal address As Byte, ByVal answer As Action(Of Form))
+        w.ClickItem(list, address)
+        w.Answer(answer)
+        WizardHarness.Raise(w.Find(Of ListView)(list), "OnDoubleClick", EventArgs.Empty)
+        Assert.True(w.AllAnswered())
+    End Sub
+
     ''' <summary>The editor that a double click on the list's device at this address opens (cancelled).</summary>
     Private Shared Function Editor(ByVal w As WizardHarness, ByVal list As String, ByVal address As Byte) As String
         Dim opened As String = Nothing
-        w.ClickItem(list, address)
-        w.Answer(Sub(f)
-                     opened = f.GetType().Name
-                     f.DialogResult = DialogResult.Cancel
-                 End Sub)
-        WizardHarness.Raise(w.Find(Of ListView)(list), "OnDoubleClick", EventArgs.Empty)
-        Assert.True(w.AllAnswered())
+        OpenEditor(w, list, address, Sub(f)
+                                         opened = f.GetType().Name
+                                         f.DialogResult = DialogResult.Cancel
+                                     End Sub)
         Return opened
     End Function
 
@@ -105,10 +110,7 @@ Public Class EnhancedTests
     ''' tells whether the wizard takes clicks again once the editor has ended.
     ''' </summary>
     Private Shared Function GoesOnAfter(ByVal w As WizardHarness, ByVal address As Byte, ByVal steps As Action(Of Form)) As Boolean
-        w.ClickItem(DEVICES, address)
-        w.Answer(Sub(f) f.BeginInvoke(Sub() steps(f)))
-        WizardHarness.Raise(w.Find(Of ListView)(DEVICES), "OnDoubleClick", EventArgs.Empty)
-        Assert.True(w.AllAnswered())
+        OpenEditor(w, DEVICES, address, Sub(f) f.BeginInvoke(Sub() steps(f)))
         Return w.Main.Enabled
     End Function
 
