@@ -34,35 +34,11 @@ namespace DALI.Tests.BMDALIManager
             ManagerForm.WaitFor(() => !poll.IsAlive, 6000);
         }
 
-        /// <summary>Answers the next T that opens, once, when the form's loop is idle.</summary>
-        static void Answer<T>(Action<T> fill) where T : Form
-        {
-            EventHandler answer = null;
-            answer = (s, e) =>
-            {
-                foreach (Form open in Application.OpenForms)
-                {
-                    T dlg = open as T;
-                    if (dlg != null)
-                    {
-                        Application.Idle -= answer;
-                        fill(dlg);
-                        return;
-                    }
-                }
-            };
-            Application.Idle += answer;
-        }
-
         /// <summary>Search → Controllers on level…, typing the level into dlgLevel as the list shows it.</summary>
         static void SearchOnLevel(frmMain form, int level)
         {
-            Answer<dlgLevel>(dlg =>
-            {
-                ((NumericUpDown)dlg.Controls["nudLevel"]).Value = level;
-                ((Button)dlg.Controls["cmdOK"]).PerformClick();
-            });
-            form.Get<MenuItem>("mnuSearchLevel").PerformClick();
+            using (new Controllers.Dialogs(Controllers.Dialogs.Ok<dlgLevel>(dlg => ((NumericUpDown)dlg.Controls["nudLevel"]).Value = level)))
+                form.Get<MenuItem>("mnuSearchLevel").PerformClick();
         }
 
         [Fact]
@@ -136,14 +112,15 @@ namespace DALI.Tests.BMDALIManager
             using (new LineControllerStub("127.0.0.3", 9))
             using (frmMain form = Start())
             {
-                Answer<dlgSearchRange>(dlg =>
+                using (new Controllers.Dialogs(f =>
                 {
+                    dlgSearchRange dlg = (dlgSearchRange)f;
                     dlg.Base = "127.0.0";
                     dlg.Start = 2;
                     dlg.End = 3;
                     dlg.DialogResult = DialogResult.OK;
-                });
-                form.Get<MenuItem>("mnuSearchAddress").PerformClick();
+                }))
+                    form.Get<MenuItem>("mnuSearchAddress").PerformClick();
                 WaitForRows(form, 1);
 
                 Assert.Equal(new[] { "127.000.000.003", "9" }, Cells(form.List().Items[0], 4, 8));
