@@ -1565,11 +1565,15 @@ namespace BMDALI_Manager
 			TogglePanel();
 		}
 		/// <summary>
-		/// Binds UDP 1235, the same port the searches broadcast to. If the bind fails, the error is
-		/// only logged and the thread still starts with whatever listener it finds.
+		/// Binds UDP 1235, the same port the searches broadcast to. Any previous listener is closed
+		/// first. If the bind fails, the error is logged and no thread is started.
 		/// </summary>
 		private void StartListener()
 		{
+			if (listener != null)
+			{
+				listener.Close();
+			}
 			try
 			{
 				listener = new UdpClient(listenerIP);
@@ -1577,6 +1581,7 @@ namespace BMDALI_Manager
 			catch (Exception ex)
 			{
 				System.Console.WriteLine(ex.Message);
+				return;
 			}
 
 			m_PollThread = new Thread(new ThreadStart(Listen));
@@ -1975,11 +1980,12 @@ namespace BMDALI_Manager
 		/// </summary>
 		private void Listen()
 		{
+			UdpClient client = listener;
 			try
 			{
 				while(true)
 				{
-					Receive(listener);
+					Receive(client);
 				}
 			}
 	
@@ -1988,7 +1994,7 @@ namespace BMDALI_Manager
 				try
 				{
 			        System.Console.WriteLine(ex.ToString());
-			        listener.Close();
+			        client.Close();
 		        }
 		        catch(Exception)
 		        {
