@@ -114,9 +114,9 @@ namespace Controllers
             // A duration of 0 or 1 shows only the start date.
             if (m_Duration > 1)
             {
-                // End is start plus Duration days, so 25 Dec with duration 3 shows "December 25 To
-                // December 28", one day past a three-day inclusive span.
-                DateTime tmpEndDate = m_StartDate.AddDays(m_Duration);
+                // End is start plus Duration - 1 days, so 25 Dec with duration 3 shows "December 25 To
+                // December 27", a three-day inclusive span.
+                DateTime tmpEndDate = m_StartDate.AddDays(m_Duration - 1);
                 sResult = sResult + " To " + tmpEndDate.ToString(sTime);
             }
 

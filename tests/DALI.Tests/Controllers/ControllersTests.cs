@@ -328,7 +328,7 @@ namespace DALI.Tests.Controllers
             Assert.Equal("GA01:80", sequences.lvwList.Items.Cast<ListViewItem>().Single().SubItems[4].Text);
             dlgHolidayList holidays = new dlgHolidayList();
             holidays.Prime(m_Main.Controllers, 1, 1);
-            Assert.Equal("December 25 To December 28", holidays.lvwList.Items.Cast<ListViewItem>().Single().SubItems[4].Text);
+            Assert.Equal("December 25 To December 27", holidays.lvwList.Items.Cast<ListViewItem>().Single().SubItems[4].Text);
 
             DALISQLHelper.DALISQL sql = new DALISQLHelper.DALISQL();
             sql.Open(m_Main.Database.ConnectionString);
