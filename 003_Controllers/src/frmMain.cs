@@ -1395,8 +1395,16 @@ namespace Controllers
           int nAccessFiles = 0;
 
           // Only .mdb files directly in m_Folder are considered; subfolders are not searched.
-          DirectoryInfo di = new DirectoryInfo(m_Folder);
-          FileInfo[] acFiles = di.GetFiles("*.mdb");
+          FileInfo[] acFiles;
+          try
+          {
+              DirectoryInfo di = new DirectoryInfo(m_Folder);
+              acFiles = di.GetFiles("*.mdb");
+          }
+          catch (System.Exception)
+          {
+              return 0;
+          }
 
           // Reset to -1 so that GetControllerDetails takes the SiteID from the Access Project row.
           m_SiteID = -1;
@@ -1427,6 +1435,7 @@ namespace Controllers
               // In sync mode, a file is imported when no ControllerInfo row names it. The match is
               // on file name only, so a file with the same name from another folder counts as
               // present.
+              bool bImport = forceImport;
               if (!forceImport)
               {
                   db = new Dali.Data.DALIBuildings(DaliHelper.GetConnectionString());
@@ -1434,10 +1443,10 @@ namespace Controllers
                           where c.Controllerdb.Equals(m_Database)
                           select c;
 
-                  forceImport = query.Count() == 0;
+                  bImport = query.Count() == 0;
               }
 
-              if (forceImport)
+              if (bImport)
               {
                   bool bGot = acc.Import(fi.FullName);
                   if (bGot)
@@ -1911,7 +1920,8 @@ namespace Controllers
         if (isOffRequest && _ECDXMLSupport.FindControllingSwitch(sIP, nCmd, nByteAddress) < 64)
         {
             mnuGroupOff.Enabled = false;
-            bgwECDSeq.RunWorkerAsync();
+            if (bgwECDSeq.IsBusy == false)
+                bgwECDSeq.RunWorkerAsync();
             return;
         }
 
@@ -2902,10 +2912,10 @@ namespace Controllers
       private IList<Dali.Data.ControllerInfo> GetSelectedControllers()
         {
 
-            IList<Dali.Data.ControllerInfo> controllers = null;
+            IList<Dali.Data.ControllerInfo> controllers = new List<Dali.Data.ControllerInfo>();
             // Controller and custom-zone nodes yield one controller, taken from m_DNO.Controller.
             // Level and site nodes yield every controller in that level or site. Any other node
-            // type returns null.
+            // type returns an empty list.
             if (_IsIndividualNodeSelected)
             {
                 int nController = m_DNO.Controller;
