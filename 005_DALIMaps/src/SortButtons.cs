@@ -171,13 +171,13 @@ namespace DALIMaps
 			//get the first element
 			Button temp = (Button)Copy[0];
 			Point p;
-			//get its current top
-			int yy = temp.Top;
+			//get its current bottom
+			int yy = temp.Bottom;
 
 			//for the remainder of the list 
 			int Y;
 			// Every later button rises by the same pixel, so only the gap under the first button
-			// narrows. No button goes above the first button's top.
+			// narrows. No button goes above the first button's bottom.
 			for (int t = 1; t < Copy.Count; t++)
 			{
 				//get an element from the list
@@ -358,13 +358,13 @@ namespace DALIMaps
 			//get the first element
 			Button temp = (Button)Copy[0];
 			Point p;
-			//get its current left
-			int yy = temp.Left;
+			//get its current right
+			int yy = temp.Right;
 
 			//for the remainder of the list 
 			int X;
 			// Every later button shifts left by the same pixel, so only the gap after the first
-			// button narrows. No button goes left of the first button's left.
+			// button narrows. No button goes left of the first button's right.
 			for (int t = 1; t < Copy.Count; t++)
 			{
 				//get an element from the list
