@@ -1609,6 +1609,7 @@ namespace DrameDex
                     {
                         System.Threading.Thread.Sleep(50);
                         netStream.Read(m_In, 0, m_In.Length);
+                        byteOut = (byte[])m_In.Clone();
                         m_DataIn = System.DateTime.Now;
                         bWaiting = false;
                         bRet = true;
