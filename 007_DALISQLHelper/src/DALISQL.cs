@@ -64,10 +64,9 @@ namespace DALISQLHelper
 			{
 				sSql1 = "SELECT DISTINCT LineA AS Lines FROM ControllerInfo ";
 				sSql2 = "SELECT DISTINCT LineB AS Lines FROM ControllerInfo ";
-				// This test uses nController > 0 while ControllerID is built for nController > -1,
-				// so a controller filter of 0 on its own does not start a WHERE clause and the
-				// query returns lines for every controller.
-				if (SiteIDString.Length > 0 || LevelIDString.Length >0 || sAddress.Length >0 || nController > 0)
+				// This test uses nController > -1, as ControllerID is built, so a controller
+				// filter of 0 on its own also starts a WHERE clause.
+				if (SiteIDString.Length > 0 || LevelIDString.Length >0 || sAddress.Length >0 || nController > -1)
 				{
 					WhereString = "WHERE ";
 					if (SiteIDString.Length >0)
@@ -106,8 +105,9 @@ namespace DALISQLHelper
 			LinesList.Add("All Lines");
 			while(Reader.Read())
 			{
-				// A NULL line value would fail this cast and throw out of the method, leaving the
-				// reader open.
+				// A NULL line value names no line and is skipped.
+				if (Reader["Lines"] == DBNull.Value)
+					continue;
 				sLine = (string)Reader["Lines"];
 				LinesList.Add(sLine.ToString());
 			}
@@ -612,18 +612,20 @@ namespace DALISQLHelper
 				else
 					Suspended = "0";
 
-				// StartDate is written as culture-formatted text here, unlike the parameter used
-				// in UpdateTimer, so it parses correctly only when the server reads dates in the
-				// same format.
+				// StartDate is passed as a DateTime parameter, as in UpdateTimer, so its format
+				// does not depend on the culture used to turn it into text.
 				string sSql = "INSERT INTO Timer (" + 
 					" SiteID,ControllerID,ID,Code,Description,Enabled,Suspended,StartDate,Duration,Frequency,Mask,Style,StartTime,EndTime,Interval )" + 
 					" VALUES (" + dg.SiteID + "," + dg.ControllerID  + "," 
 					+ dg.ID + ", '" + SqlText(dg.Code) 
-					+ "','" + SqlText(dg.Description) + "'," + Enabled + ", "+Suspended+",'"
-					+ dg.StartDate.ToString() + "'," + dg.Duration + ","
+					+ "','" + SqlText(dg.Description) + "'," + Enabled + ", "+Suspended+","
+					+ "@startdate," + dg.Duration + ","
 					+ dg.Frequency + "," + dg.Mask + "," + dg.Style + "," + dg.StartTime 
 					+ "," + dg.EndTime + "," + dg.Interval+ ")";
-				ExecuteNonQuery(sSql,false);
+				SqlCommand cmd = new SqlCommand(sSql, m_SqlCn);
+				cmd.Parameters.Add("@startdate",System.Data.SqlDbType.DateTime);
+				cmd.Parameters["@startdate"].Value = dg.StartDate;
+				cmd.ExecuteNonQuery();
 			}
 			catch(Exception e)
 			{
@@ -820,7 +822,7 @@ namespace DALISQLHelper
 		}
         /// <summary>
         /// Returns only ID, Code and Description for each sequence; Steps is not read. A row that
-        /// fails to convert is skipped and the loop goes on. The reader is not closed here.
+        /// fails to convert is skipped and the loop goes on. The reader is closed before returning.
         /// </summary>
         public System.Collections.ArrayList ExtractDaliSequenceList(int SiteID, int ControllerID)
         {
@@ -845,6 +847,7 @@ namespace DALISQLHelper
 					Console.WriteLine(e.Message);
 				}
 			}
+			Reader.Close();
 			return List;
 		}
         #endregion
@@ -860,15 +863,18 @@ namespace DALISQLHelper
 				else
 					Enabled = "0";
 
-				// StartDate is sent as culture-formatted text, so it depends on the server reading
-				// dates in the same format.
+				// StartDate is passed as a DateTime parameter, so its format does not depend on
+				// the culture used to turn it into text.
 				string sSql = "INSERT INTO Holiday (" + 
 					" SiteID,ControllerID,ID,Code,Description,Enabled,StartDate,Duration )" + 
 					" VALUES (" + dg.SiteID + "," + dg.ControllerID  + "," 
 					+ dg.ID + ", '" + SqlText(dg.Code) 
-					+ "','" + SqlText(dg.Description) + "'," + Enabled + ", '"
-					+ dg.StartDate.ToString() + "'," + dg.Duration + ")";
-				ExecuteNonQuery(sSql,false);
+					+ "','" + SqlText(dg.Description) + "'," + Enabled + ", "
+					+ "@startdate," + dg.Duration + ")";
+				SqlCommand cmd = new SqlCommand(sSql, m_SqlCn);
+				cmd.Parameters.Add("@startdate",System.Data.SqlDbType.DateTime);
+				cmd.Parameters["@startdate"].Value = dg.StartDate;
+				cmd.ExecuteNonQuery();
 			}
 			catch(Exception e)
 			{

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;
+using System.Globalization;
 using System.Linq;
 using DALI.Tests.Support;
 using DALIScheduler;
@@ -75,7 +76,17 @@ namespace DALI.Tests.Data
         public void TimersSequencesAndHolidaysAreInsertedUpdatedAndDeleted()
         {
             DALITimer timer = new DALITimer { SiteID = 1, ControllerID = 4, ID = 1, Code = "TM01", Description = "Morning", Enabled = true, StartDate = new DateTime(2024, 3, 1, 6, 0, 0), Duration = 30, Frequency = 1, Mask = 0x1F };
-            m_Sql.InsertTimer(timer);
+            CultureInfo culture = CultureInfo.CurrentCulture;
+            CultureInfo.CurrentCulture = new CultureInfo("en-GB");                             // dates written day first
+            try
+            {
+                m_Sql.InsertTimer(timer);
+            }
+            finally
+            {
+                CultureInfo.CurrentCulture = culture;
+            }
+            Assert.Equal(new DateTime(2024, 3, 1, 6, 0, 0), (DateTime)m_Sql.ExecuteScalar("SELECT StartDate FROM Timer WHERE ControllerID = 4", false));
             timer.Description = "Early";
             timer.StartDate = new DateTime(2024, 3, 1, 5, 30, 0);
             m_Sql.UpdateTimer(timer);

@@ -152,6 +152,7 @@ namespace DALI.Tests.Data
 
             DALISequence sequence = (DALISequence)sql.ExtractDaliSequenceList(1, 1).Cast<object>().Single();
             Assert.Equal("SQ02", sequence.Code);
+            Assert.Equal(1, (int)sql.ExecuteScalar("SELECT COUNT(*) FROM Sequence", false));     // the list's reader is closed
             sql.Close();
         }
 
