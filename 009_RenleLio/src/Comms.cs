@@ -983,7 +983,7 @@ namespace RenleLio
 
         public void SwitchSequenceMinsSecWrite(byte bAddress, bool bExtended, byte bProfile, byte byteValue)
         {
-            byte DTR2 = (byte)(220 + bProfile);
+            byte DTR2 = 130;
             byte DeviceFamily = 0xdd;
             enhancedSet(DTR2, bAddress, DeviceFamily, byteValue, bExtended);
         }
