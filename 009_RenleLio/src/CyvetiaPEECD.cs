@@ -72,9 +72,15 @@ namespace RenleLio
         public CyvetiaPEECD(CyvetiaPEECD other)
             : base(other)
         {
-            // Only the profiles are copied here beyond what the base copies; the sensor and
-            // twilight fields stay at their initializer values (0xFF, 0x0F, 100, 300, zeros)
-            // instead of the source values.
+            // The sensor and twilight fields and the profiles are copied here beyond what the
+            // base copies.
+            sensor_PE_OffOnScence = other.sensor_PE_OffOnScence;
+            sensor_last_on = other.sensor_last_on;
+            sensor_Lux_Following = other.sensor_Lux_Following;
+            sensor_Lux_TwilightEnabled = other.sensor_Lux_TwilightEnabled;
+            sensor_Lux_TwilightOn = other.sensor_Lux_TwilightOn;
+            sensor_Lux_TwilightOff = other.sensor_Lux_TwilightOff;
+            sensor_Lux_TwilightUsePir = other.sensor_Lux_TwilightUsePir;
             listProfiles = new ArrayList();
             foreach (CyvetiaPEProfile profile in other.Profiles)
             {
@@ -229,9 +235,8 @@ namespace RenleLio
 
         public CyvetiaPEProfile(CyvetiaPEProfile other)
         {
-            // Only the ratio, step, tolerance and action-time fields and the targets are copied;
-            // twilight values, sensor mode and the sensor_* fields keep their defaults in the
-            // clone.
+            // The ratio, step, tolerance, action-time and twilight fields, the sensor mode, the
+            // sensor settings and the targets are copied.
             m_RatioTarget1 = other.m_RatioTarget1;
             m_RatioTarget2 = other.m_RatioTarget2;
             m_RatioTarget3 = other.m_RatioTarget3;
@@ -239,6 +244,17 @@ namespace RenleLio
             m_PE_Step = other.m_PE_Step;
             m_PE_Tolerance = other.m_PE_Tolerance;
             m_PE_ActionTime = other.m_PE_ActionTime;
+            m_PE_TwilightOff = other.m_PE_TwilightOff;
+            m_PE_TwilightOn = other.m_PE_TwilightOn;
+            _sensor_mode = other._sensor_mode;
+            sensor_target_lux_hb = other.sensor_target_lux_hb;
+            sensor_target_lux_lb = other.sensor_target_lux_lb;
+            sensor_lux_tolerance = other.sensor_lux_tolerance;
+            sensor_light_action_time = other.sensor_light_action_time;
+            sensor_light_step_time = other.sensor_light_step_time;
+            sensor_query_status = other.sensor_query_status;
+            sensor_comfort_level = other.sensor_comfort_level;
+            lux_sensor_range = other.lux_sensor_range;
 
             listPETargets = new ArrayList();
             foreach (CyvetiaTarget target in other.PETargets)
