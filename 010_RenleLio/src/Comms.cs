@@ -784,13 +784,14 @@ namespace RenleLio
             fValue = nRange;
             fValue = fValue / 65535.0F;
 
-            // bFunction already includes Profile from its declaration, so adding Profile again
-            // gives 200 + 2×Profile; for profile 1 the low byte comes from 202 and the high byte
-            // from 206. This read does not set register 199 as the write path does.
-            bFunction = (byte)(bFunction + Profile);
+            // bFunction already includes Profile from its declaration. Register 199 selects which
+            // half the query returns: 0 for the low byte, then 1 for the high byte, matching the
+            // write path.
+            enhancedSet(199, bAddress, 222, 0, true);
             btResult = enhancedQuery(254, bAddress, 222, bFunction, true);
             fTargetLux = btResult[1];
-            btResult = enhancedQuery(254, bAddress, 222, (byte)(bFunction + 4), true);
+            enhancedSet(199, bAddress, 222, 1, true);
+            btResult = enhancedQuery(254, bAddress, 222, bFunction, true);
             fValueh = btResult[1];
             fValueh = fValueh * 256;
             fValueh = fValueh + fTargetLux;
