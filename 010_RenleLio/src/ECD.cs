@@ -1045,7 +1045,7 @@ namespace RenleLio
 		}
 		/// <summary>
 		/// This constructor skips SwitchTiming and the sequence defaults, so SwitchTiming stays
-		/// null and cloning such a switch throws.
+		/// null.
 		/// </summary>
 		public CyvetiaSwitchECD(byte bAddress, bool bExtended)
 		{
@@ -1079,7 +1079,7 @@ namespace RenleLio
             longPressRepeatRate = other.longPressRepeatRate;
             sensor_allc_target = other.sensor_allc_target;
             sensor_comfort_target = other.sensor_comfort_target;
-            SwitchTiming = (CyvetiaSwitchTiming)other.SwitchTiming.Clone();
+            SwitchTiming = (other.SwitchTiming == null) ? null : (CyvetiaSwitchTiming)other.SwitchTiming.Clone();
             switch_override_sequence = other.switch_override_sequence;
             switch_sequence_trigger = other.switch_sequence_trigger;
             switch_Enable_ONandUp = other.switch_Enable_ONandUp;
