@@ -1125,8 +1125,8 @@ namespace DrameDex
                 foreach (char ch in sMsg)
                     btMsg[i++] = Convert.ToByte(ch);
 
-                if (SendMsg(btMsg)) 
-                    cr = 1;
+                if (!SendMsg(btMsg))
+                    cr = 0;
             }
             catch
             {
@@ -1305,6 +1305,7 @@ namespace DrameDex
                 Comms = Byte.Parse(Temp.Substring(0, 2), System.Globalization.NumberStyles.HexNumber);
                 Status = Byte.Parse(Temp.Substring(2, 2), System.Globalization.NumberStyles.HexNumber);
                 Level = Byte.Parse(Temp.Substring(4, 2), System.Globalization.NumberStyles.HexNumber);
+                bt = true;
                 
             }
 
@@ -1342,6 +1343,7 @@ namespace DrameDex
                   Status[Pos] = Byte.Parse(Temp.Substring(2, 2), System.Globalization.NumberStyles.HexNumber);
                   Level[Pos] = Byte.Parse(Temp.Substring(4, 2), System.Globalization.NumberStyles.HexNumber);
                }
+               bt = true;
             }
 
             return bt;
