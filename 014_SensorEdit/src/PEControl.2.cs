@@ -300,7 +300,15 @@ namespace SensorEdit
 
         public void PESet(float fLux)
         {
-            numLux.Value = (decimal)fLux;
+            if (float.IsNaN(fLux))
+                return;
+
+            if (fLux >= (float)numLux.Maximum)
+                SetNumValue(numLux, numLux.Maximum);
+            else if (fLux <= (float)numLux.Minimum)
+                SetNumValue(numLux, numLux.Minimum);
+            else
+                SetNumValue(numLux, (decimal)fLux);
         }
 
         public void PEGet(out float fLux)
