@@ -595,6 +595,8 @@ namespace SensorEdit
             SetNumValue(numActionTime, btActionTime);
 
 
+            m_TwilightOff = TwilightOff;
+            m_TwilightOn = TwilightOn;
             SetNumValue(numTwilightOff, TwilightOff);
             SetNumValue(numTwilightOn,   TwilightOn);
 
@@ -607,7 +609,7 @@ namespace SensorEdit
 
         /// <summary>
         /// Returns the stored copies rather than the live control values, except the PIR choice,
-        /// which is read from the radio button. Twilight levels are set only by UpdateAll.
+        /// which is read from the radio button. Twilight levels are stored by Prime and UpdateAll.
         /// </summary>
         public void Extract(out byte Target1, out byte Target2, out byte Target3, out byte Target4, out byte btStep, out byte btTolerance, out byte btActionTime, out int TwilightOff, out int TwilightOn, out bool peUsePirandPE)
         {
