@@ -73,7 +73,7 @@ namespace SensorEdit
                 numCustom.Visible = false;
             }
                        
-            byte val = 150;
+            byte val = Extract();
             OnValueChanged(new ValueChangedEventArgs(val));
         }
 
