@@ -1131,8 +1131,8 @@ namespace DrameDex
 
         /// <summary>
         /// Time, End and Period are each written as five hex digits, so values up to 0xFFFFF fit. A
-        /// larger value adds digits and throws once the 45-byte buffer fills. A reply is not needed
-        /// for a result of 1.
+        /// larger value adds digits and throws once the 45-byte buffer fills. Without a reply the
+        /// result is 0.
         /// </summary>
         public uint PrimeTimers(byte ID, byte bEnabled, byte Year, byte Month, byte Day, byte Days, byte Mask, long Time, byte Type, long End, long Period)
         {
@@ -1166,9 +1166,9 @@ namespace DrameDex
                     byteOut[i++] = System.Convert.ToByte(c);
 
                 }
-                if (SendMsg(byteOut))
+                if (!SendMsg(byteOut))
                 {
-                    lReturn = 1;
+                    lReturn = 0;
                 }
             }
             catch
