@@ -412,9 +412,10 @@ namespace SensorEdit
         }
         public void PESet(float fLux)
         {
-            // There is no clamp here, so fLux must already be within 0..32000 or the assignment
-            // throws.
-            numLux.Value = (decimal)fLux;
+            // A stored target outside the control's range is clamped as a device reading is; NaN
+            // leaves the value as it was.
+            if (!float.IsNaN(fLux))
+                SetNumValue(numLux, (decimal)Math.Max(Math.Min(fLux, (float)numLux.Maximum), (float)numLux.Minimum));
         }
 
         public void PEGet(out float fLux)

@@ -260,10 +260,14 @@ namespace DALI.Tests
             {
                 Comms comms = Connect(stub);
                 ECGs line = new ECGs();
+                CyvetiaPEECD stored = new CyvetiaPEECD(0, true);
+                stored.Profiles[0].sensor_target_lux_hb = 40000;                             // beyond the editor's 32000
+                line.AddECGs(stored);
                 Dialogs.Run(() => Dialogs.Main(comms, line, 0x206).ShowPe(),
                     Dialogs.On<DlgPe>(f =>
                     {
                         PeControl pe = Dialogs.Get<PeControl[]>(f, "m_Pe")[0];
+                        Assert.Equal(32000, (int)Dialogs.Get<NumericUpDown>(pe, "numLux").Value);
                         pe.PEEnabled = true;
                         Dialogs.Get<Button>(pe, "cmdUseCurrent").PerformClick();                // "Read Lux level"
                         Assert.Equal(125, (int)Dialogs.Get<NumericUpDown>(pe, "numLux").Value);
