@@ -1313,12 +1313,12 @@ namespace RenleLio
         {
             byte DTR2 = (byte)(200 + Profile);
             byte LSB, MSB;
-            float http = (float)nLevel;
-            http = (float)(http / 65535.0);
+            float luxPerStep = (float)nLevel;
+            luxPerStep = (float)(luxPerStep / 65535.0);
 
             // A zero nLevel makes the divisor zero, and the float result then overflows the byte
             // casts below.
-            float num = (float)((double)fTarget / (double)http);
+            float num = (float)((double)fTarget / (double)luxPerStep);
             MSB = (byte)((double)num / 256.0);
             LSB = (byte)((double)num - (double)MSB * 256.0);
 
@@ -1339,8 +1339,8 @@ namespace RenleLio
             byte DTR2 = (byte)(200 + Profile);
             byte[] btResult;
             float HByte;
-            float http = (float)nRange;
-            http = (float)(http / 65535.0);
+            float luxPerStep = (float)nRange;
+            luxPerStep = (float)(luxPerStep / 65535.0);
 
             btResult = enhancedQuery(254, bAddress, 222, DTR2, true);
             fTargetLux = (float)btResult[1];
@@ -1349,7 +1349,7 @@ namespace RenleLio
             HByte = (HByte * 256);
             HByte = (HByte) + fTargetLux;
 
-            fTargetLux = http * HByte;
+            fTargetLux = luxPerStep * HByte;
         }
 
 
@@ -1362,11 +1362,11 @@ namespace RenleLio
         {
             byte LowByte, HighByte;
             byte DTR2 = 184;
-            float http = (float)1000;
-            http = (float)(http / 65536.0);
+            float luxPerStep = (float)1000;
+            luxPerStep = (float)(luxPerStep / 65536.0);
 
 
-            float num = (float)((double)fTarget / (double)http);
+            float num = (float)((double)fTarget / (double)luxPerStep);
             HighByte = (byte)((double)num / 256.0);
             LowByte = (byte)((double)num - (double)HighByte * 256.0);
 
@@ -1385,8 +1385,8 @@ namespace RenleLio
             byte DTR2 = 184;
             byte[] btResult;
             float HByte;
-            float http = (float)1000;
-            http = (float)(http / 65536.0);
+            float luxPerStep = (float)1000;
+            luxPerStep = (float)(luxPerStep / 65536.0);
 
             enhancedSet(199, bAddress, 222, 0, true);
             btResult = enhancedQuery(254, bAddress, 222, DTR2, true);
@@ -1397,7 +1397,7 @@ namespace RenleLio
             HByte = (HByte * 256);
             HByte = (HByte) + fTargetLux;
 
-            fTargetLux = http * HByte;
+            fTargetLux = luxPerStep * HByte;
             // The decimal-to-int conversion rounds to the nearest whole lux, and a midpoint value
             // goes to the even neighbour.
             fTargetLux = Convert.ToInt32((decimal)fTargetLux);
@@ -1409,11 +1409,11 @@ namespace RenleLio
         {
             byte LowByte, HighByte;
             byte DTR2 = 185;
-            float http = (float)1000;
-            http = (float)(http / 65536.0);
+            float luxPerStep = (float)1000;
+            luxPerStep = (float)(luxPerStep / 65536.0);
 
 
-            float num = (float)((double)fTarget / (double)http);
+            float num = (float)((double)fTarget / (double)luxPerStep);
             HighByte = (byte)((double)num / 256.0);
             LowByte = (byte)((double)num - (double)HighByte * 256.0);
 
@@ -1428,8 +1428,8 @@ namespace RenleLio
             byte DTR2 = 185;
             byte[] btResult;
             float HByte;
-            float http = (float)1000;
-            http = (float)(http / 65536.0);
+            float luxPerStep = (float)1000;
+            luxPerStep = (float)(luxPerStep / 65536.0);
 
             enhancedSet(199, bAddress, 222, 0, true);
             btResult = enhancedQuery(254, bAddress, 222, DTR2, true);
@@ -1440,7 +1440,7 @@ namespace RenleLio
             HByte = (HByte * 256);
             HByte = (HByte) + fTargetLux;
 
-            fTargetLux = http * HByte;
+            fTargetLux = luxPerStep * HByte;
             fTargetLux = Convert.ToInt32((decimal)fTargetLux);
         }
 
@@ -1539,8 +1539,8 @@ namespace RenleLio
         {
             byte[] btResult;
             float HByte;
-            float http = (float)nRange;
-            http = (float)(http / 65535.0);
+            float luxPerStep = (float)nRange;
+            luxPerStep = (float)(luxPerStep / 65535.0);
 
             btResult = enhancedQuery(254, bAddress, 222, 21, true);
             fTargetLux = (float)btResult[1];
@@ -1549,7 +1549,7 @@ namespace RenleLio
             HByte = (HByte * 256);
             HByte = (HByte) + fTargetLux;
 
-            fTargetLux = http * HByte;
+            fTargetLux = luxPerStep * HByte;
 
         }
 
