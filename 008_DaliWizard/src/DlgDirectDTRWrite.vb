@@ -130,10 +130,10 @@ cmdClose.Click
 
     Private Sub cmdUpgrade_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdUpgrade.Click
         Try
-            ' Any failure here is caught and ignored.
+            ' Any failure here is caught and reported to the user.
             _socket.BroadcastSensorUpgrade()
         Catch ex As Exception
-
+            MessageBox.Show("Sensor upgrade failed: " & ex.Message)
         End Try
 
     End Sub
