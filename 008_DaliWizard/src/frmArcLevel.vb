@@ -59,6 +59,7 @@ Public Class frmArcLevel
             Else
                 ' Setting Value in code raises no Scroll event, so the text boxes are refreshed
                 ' here.
+                chkMask.Checked = False
                 sldArc.Value = Value
                 txtArcPercent.Text = ArcLevelPercent(CByte(sldArc.Value), "0.000", "-")
                 txtArcLevel.Text = sldArc.Value.ToString()
