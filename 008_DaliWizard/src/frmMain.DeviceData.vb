@@ -157,7 +157,7 @@ Partial Public Class frmMain
 
             If (My.Settings.DisplayStyle = DisplayEnum.DISPLAY_DEVICETYPE) Then
 
-                If (GroupIndex < lvwListView.Groups.Count) Then
+                If (LVW_GROUP_OFFSET + ECGArray(bytAddress).DeviceType < lvwListView.Groups.Count) Then
                     ' The device type group index is the offset plus the type. Type 6 gives group
                     ' 25.
                     lvwItem.Group = lvwListView.Groups.Item(LVW_GROUP_OFFSET + ECGArray(bytAddress).DeviceType)
@@ -212,7 +212,7 @@ Partial Public Class frmMain
                  "Device Type " & i.ToString & " : " & strGroupName)
         Next
 
-        lvwControl.Groups.Add((256).ToString, "Device Type " & (256).ToString & " : " & DeviceTypeText(256, 255))
+        lvwControl.Groups.Add((LVW_GROUP_OFFSET + 256).ToString, "Device Type " & (256).ToString & " : " & DeviceTypeText(256, 255))
 
     End Sub
 
@@ -531,9 +531,11 @@ Partial Public Class frmMain
         Else    'Dialog cancelled
             ' Cancelling calls InhibitReset and returns False so the caller skips the scan.
             m_Cyvetia.InhibitReset()
+            frmScanO.Dispose()
             Return False
         End If
 
+        frmScanO.Dispose()
         Return True
 
     End Function
@@ -635,6 +637,8 @@ Partial Public Class frmMain
             End Try
         End If
 
+        dlgMAdv.Dispose()
+
         System.Windows.Forms.Cursor.Current = Cursors.Default
 
     End Sub
@@ -658,6 +662,8 @@ Partial Public Class frmMain
         If DaliSend(2, bytAddress, False, 221, aryReadBuffer, False) = 1 Then
             bytResponse = aryReadBuffer(1)
         End If
+
+        Return bytResponse
 
     End Function
 
@@ -1053,6 +1059,7 @@ Partial Public Class frmMain
         Catch ex As Exception
             SCIHeader = clsECG.SCI_HEADER.SCI_NO_RESPONSE
             SCIError = clsECG.SCI_ERROR.RESULT_RECEIVE_ERROR
+            TransOk = False
         End Try
 
         Return TransOk
