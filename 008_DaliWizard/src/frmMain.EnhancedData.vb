@@ -542,12 +542,12 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        bytOldAddress = lvwDevicesEnhanced.FocusedItem.Tag
+        bytOldAddress = lvwDevicesEnhanced.SelectedItems(0).Tag
         strText = "Enter the new address for the device " + bytOldAddress.ToString + "."
         strReply = InputBox(strText, "Change Address", bytOldAddress.ToString)
         If strReply.Length = 0 Then Exit Sub
         ' Only 0 to 63 are accepted because that is the short address range the arrays cover.
-        If Val(strReply) < 0 Or Val(strReply) > 63 Then
+        If Not Byte.TryParse(strReply, bytNewAddress) OrElse bytNewAddress > 63 Then
             strText = "Invalid address." + vbCrLf + "Enter an address between 0 and 63."
             MessageBox.Show(strText, "Invalid Address", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
@@ -576,11 +576,11 @@ Partial Public Class frmMain
                     ECDArray(bytNewAddress).QueryResult = clsECG.ResultEnum.RESULT_ERROR
 
                     ' Display style 2 rebuilds the whole list. The other styles only retag the
-                    ' focused row in place.
+                    ' selected row in place.
                     If My.Settings.DisplayStyle = 2 Then
                         RefreshListViewEnhanced()
                     Else
-                        With lvwDevicesEnhanced.FocusedItem
+                        With lvwDevicesEnhanced.SelectedItems(0)
                             .Tag = bytNewAddress
                             .Text = bytNewAddress.ToString("00")
                         End With
@@ -618,7 +618,7 @@ Partial Public Class frmMain
                                     .Text = bytOldAddress.ToString("00")
                                 End With
                             End If
-                            With lvwDevicesEnhanced.FocusedItem
+                            With lvwDevicesEnhanced.SelectedItems(0)
                                 .Tag = bytNewAddress
                                 .Text = bytNewAddress.ToString("00")
                             End With
@@ -644,7 +644,7 @@ Partial Public Class frmMain
                 If My.Settings.DisplayStyle = 2 Then
                     RefreshListViewEnhanced()
                 Else
-                    With lvwDevicesEnhanced.FocusedItem
+                    With lvwDevicesEnhanced.SelectedItems(0)
                         .Tag = bytNewAddress
                         .Text = bytNewAddress.ToString("00")
                     End With
@@ -666,13 +666,13 @@ Partial Public Class frmMain
     ''' both must change together.
     ''' </summary>
     Private Sub butSaveFile_Click(sender As Object, e As EventArgs)
-        ' Any save error is swallowed with no message.
+        ' Any save error is reported in a message box.
         Try
             Dim path As String = My.Settings.ProjectFolder + "/"
             Dim sName As String = ExtractIPAddress()
             m_DALILine.PageHomeSave(m_DALILine, path & sName & "_" & cboLoop.SelectedIndex.ToString & ".xml")
         Catch ex As Exception
-
+            MessageBox.Show("The line data could not be saved." & vbCrLf & ex.Message, "Save File", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -688,7 +688,7 @@ Partial Public Class frmMain
             RefreshListView()
             RefreshListViewEnhanced()
         Catch ex As Exception
-
+            MessageBox.Show("The line data could not be loaded." & vbCrLf & ex.Message, "Load File", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -738,7 +738,7 @@ Partial Public Class frmMain
         End If
 
         ' The row Tag holds the short address, which indexes ECDArray directly.
-        bytAddress = lvwList.FocusedItem.Tag
+        bytAddress = lvwList.SelectedItems(0).Tag
         SensorPage.ShortAddress = bytAddress
         bytDeviceType = ECDArray(bytAddress).DeviceType
         Console.WriteLine("Selected " & bytAddress.ToString & " " & bytDeviceType.ToString)
