@@ -38,7 +38,7 @@ Partial Public Class frmMain
             Return
         End If
         Dim bytAddress As Byte
-        bytAddress = lvwDevicesEnhanced.FocusedItem.Tag
+        bytAddress = lvwDevicesEnhanced.SelectedItems(0).Tag
         Dim bytProfile As Byte
         ' ProfileGet is read as zero-based. The +1 turns 0 to 3 into the 1 to 4 used on the menus,
         ' so 0 displays as "Current Profile = 1".
@@ -53,7 +53,7 @@ Partial Public Class frmMain
             Return
         End If
         Dim bytAddress As Byte
-        bytAddress = lvwDevicesEnhanced.FocusedItem.Tag
+        bytAddress = lvwDevicesEnhanced.SelectedItems(0).Tag
         ' Menu numbering is one-based and the device profile is zero-based, so menu item 1 sends
         ' 0.
         m_Cyvetia.ProfileSet(bytAddress, 0)
@@ -65,7 +65,7 @@ Partial Public Class frmMain
             Return
         End If
         Dim bytAddress As Byte
-        bytAddress = lvwDevicesEnhanced.FocusedItem.Tag
+        bytAddress = lvwDevicesEnhanced.SelectedItems(0).Tag
         m_Cyvetia.ProfileSet(bytAddress, 1)
     End Sub
 
@@ -75,7 +75,7 @@ Partial Public Class frmMain
             Return
         End If
         Dim bytAddress As Byte
-        bytAddress = lvwDevicesEnhanced.FocusedItem.Tag
+        bytAddress = lvwDevicesEnhanced.SelectedItems(0).Tag
         m_Cyvetia.ProfileSet(bytAddress, 2)
     End Sub
 
@@ -85,7 +85,7 @@ Partial Public Class frmMain
             Return
         End If
         Dim bytAddress As Byte
-        bytAddress = lvwDevicesEnhanced.FocusedItem.Tag
+        bytAddress = lvwDevicesEnhanced.SelectedItems(0).Tag
         m_Cyvetia.ProfileSet(bytAddress, 3)
     End Sub
 
@@ -111,7 +111,7 @@ Partial Public Class frmMain
             Return
         End If
         Dim bytAddress As Byte
-        bytAddress = lvwConfigEnhanced.FocusedItem.Tag
+        bytAddress = lvwConfigEnhanced.SelectedItems(0).Tag
 
         Dim strMessage As String
         strMessage = "Do you really want to delete device " & bytAddress.ToString & " from the configuration file."
@@ -133,18 +133,18 @@ Partial Public Class frmMain
     ''' a failure report. An empty list reports a pass.
     ''' </summary>
     Private Sub VerifyEnhancedView()
-        pbScan.Value = pbScanEnhanced.Minimum
-        pbScan.Maximum = 64
+        pbScanEnhanced.Value = pbScanEnhanced.Minimum
+        pbScanEnhanced.Maximum = 64
         Dim boolFailure As Boolean = False
         For Each liItem As ListViewItem In lvwDevicesEnhanced.Items
             Try
                 ' The bar wraps back to Minimum one step before Maximum, so it cycles instead of
                 ' overrunning on lists longer than 64. The Try swallows any range error from
                 ' setting Value.
-                If pbScan.Value + 1 = pbScan.Maximum Then
-                    pbScan.Value = pbScan.Minimum
+                If pbScanEnhanced.Value + 1 = pbScanEnhanced.Maximum Then
+                    pbScanEnhanced.Value = pbScanEnhanced.Minimum
                 Else
-                    pbScan.Value += 1
+                    pbScanEnhanced.Value += 1
                 End If
             Catch ex As Exception
             End Try
@@ -165,7 +165,7 @@ Partial Public Class frmMain
         Else
             MessageBox.Show("Pass verification", "Verify")
         End If
-        pbScan.Value = 0
+        pbScanEnhanced.Value = 0
     End Sub
 
 
@@ -366,7 +366,7 @@ Partial Public Class frmMain
             Exit Function
         End If
         Dim bytAddress As Byte
-        bytAddress = lvScreen.FocusedItem.Tag
+        bytAddress = lvScreen.SelectedItems(0).Tag
         GetEnhancedAddress = bytAddress
     End Function
 
@@ -427,13 +427,14 @@ Partial Public Class frmMain
 
     Private Sub cmdSelectEnhanced_Click(sender As System.Object, e As System.EventArgs) Handles cmdSelectEnhanced.Click
         ' The old selection is cleared before polling starts, so the first tick cannot report a
-        ' stale pick. If any step throws, the error is swallowed and the timer may stay off.
+        ' stale pick. If any step throws, the error is shown and the timer may stay off.
         Try
             m_Cyvetia.SelectionClear()
             EnhancedClearHighlight()
             m_SelectStart = Date.Now
             tmrPollSelect.Enabled = True
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Select")
         End Try
     End Sub
 
@@ -613,7 +614,7 @@ Partial Public Class frmMain
     Private Sub FileLoad()
         Dim dlgFile As New OpenFileDialog
         Dim strFile As String
-        ' Errors are swallowed, and a cancelled dialog leaves the current configuration untouched.
+        ' Errors are reported, and a cancelled dialog leaves the current configuration untouched.
         Try
             strFile = ExtractFileName()
             dlgFile.Filter = "Configuration files (*.xml)|*.xml"
@@ -634,6 +635,7 @@ Partial Public Class frmMain
 
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Load")
         End Try
     End Sub
 
@@ -656,6 +658,7 @@ Partial Public Class frmMain
                 RefreshBothEnhancedViews()
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Merge")
         End Try
     End Sub
 
@@ -677,6 +680,7 @@ Partial Public Class frmMain
                 m_DALILine.PageHomeSave(m_DALILine, strFile)
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Save")
         End Try
     End Sub
 
@@ -785,6 +789,7 @@ Partial Public Class frmMain
             LoadECDFromFile()
             RefreshListViewEnhanced()
         End If
+        frmDlgECGAdd.Dispose()
 
     End Sub
 
@@ -794,7 +799,7 @@ Partial Public Class frmMain
             Return
         End If
         Dim bytAddress As Byte
-        bytAddress = lvwDevicesEnhanced.FocusedItem.Tag
+        bytAddress = lvwDevicesEnhanced.SelectedItems(0).Tag
 
         Dim strMessage As String
         strMessage = "Do you really want to delete device " & bytAddress.ToString & " from the configuration file."
