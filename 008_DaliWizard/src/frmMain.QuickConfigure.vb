@@ -55,7 +55,7 @@ Partial Public Class frmMain
 
         ' The item tag holds the device address. CByte throws if it is not a number from 0 to 255,
         ' and nothing in this handler catches that.
-        bytDevice = CByte(lvwConfigEnhanced.FocusedItem.Tag)
+        bytDevice = CByte(lvwConfigEnhanced.SelectedItems(0).Tag)
 
         If (MessageBox.Show("Do you want to reset Device:" + bytDevice.ToString + " back to its factory default? After a factory reset please read the new setting from the device", "Factory Reset", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes) Then
             m_Cyvetia.FactoryReset(bytDevice)
@@ -73,13 +73,14 @@ Partial Public Class frmMain
             Beep()
             Return
         End If
-        bytDevice = CByte(lvwConfigEnhanced.FocusedItem.Tag)
-        ' Any exception from the writes is discarded, so the cursor is reset on both paths.
+        bytDevice = CByte(lvwConfigEnhanced.SelectedItems(0).Tag)
+        ' Any exception from the writes is reported, and the cursor is reset on both paths.
         Try
             Cursor.Current = Cursors.WaitCursor
             m_Cyvetia.SensorLastOnWrite(bytDevice, 0)
             m_Cyvetia.SensorTriggeredByOthersWrite(bytDevice, 0)
         Catch excpt As Exception
+            MessageBox.Show("Writing the last-on settings to Device:" + bytDevice.ToString + " failed. " + excpt.Message, "Last On")
         End Try
         Cursor.Current = Cursors.Default
     End Sub
@@ -91,12 +92,13 @@ Partial Public Class frmMain
             Beep()
             Return
         End If
-        bytDevice = CByte(lvwConfigEnhanced.FocusedItem.Tag)
+        bytDevice = CByte(lvwConfigEnhanced.SelectedItems(0).Tag)
         Try
             Cursor.Current = Cursors.WaitCursor
             m_Cyvetia.SensorLastOnWrite(bytDevice, 15)
             m_Cyvetia.SensorTriggeredByOthersWrite(bytDevice, 15)
         Catch excpt As Exception
+            MessageBox.Show("Clearing the last-on settings of Device:" + bytDevice.ToString + " failed. " + excpt.Message, "Last On")
         End Try
         Cursor.Current = Cursors.Default
     End Sub
@@ -108,7 +110,7 @@ Partial Public Class frmMain
             Beep()
             Return
         End If
-        bytDev = CByte(lvwConfigEnhanced.FocusedItem.Tag)
+        bytDev = CByte(lvwConfigEnhanced.SelectedItems(0).Tag)
         SetupSwitchProfileSeq(bytDev)
     End Sub
 
@@ -123,7 +125,7 @@ Partial Public Class frmMain
             Beep()
             Return
         End If
-        bytDevice = CByte(lvwConfigEnhanced.FocusedItem.Tag)
+        bytDevice = CByte(lvwConfigEnhanced.SelectedItems(0).Tag)
         m_Cyvetia.EnableAskPermmisionOff(bytDevice, 0)
     End Sub
 
@@ -134,7 +136,7 @@ Partial Public Class frmMain
             Beep()
             Return
         End If
-        bytDevice = CByte(lvwConfigEnhanced.FocusedItem.Tag)
+        bytDevice = CByte(lvwConfigEnhanced.SelectedItems(0).Tag)
         m_Cyvetia.EnableAskPermmisionOff(bytDevice, 255)
     End Sub
 
@@ -145,7 +147,7 @@ Partial Public Class frmMain
             Beep()
             Return
         End If
-        bytDevice = CByte(lvwConfigEnhanced.FocusedItem.Tag)
+        bytDevice = CByte(lvwConfigEnhanced.SelectedItems(0).Tag)
         m_Cyvetia.EnableAskPermmisionOn(bytDevice, 0)
     End Sub
 
@@ -156,7 +158,7 @@ Partial Public Class frmMain
             Beep()
             Return
         End If
-        bytDevice = CByte(lvwConfigEnhanced.FocusedItem.Tag)
+        bytDevice = CByte(lvwConfigEnhanced.SelectedItems(0).Tag)
         m_Cyvetia.EnableAskPermmisionOn(bytDevice, 255)
     End Sub
 
@@ -167,7 +169,7 @@ Partial Public Class frmMain
             Beep()
             Return
         End If
-        bytDevice = CByte(lvwConfigEnhanced.FocusedItem.Tag)
+        bytDevice = CByte(lvwConfigEnhanced.SelectedItems(0).Tag)
         DoubleSensorTargets(bytDevice, 0, 0, 0, 0)
     End Sub
 
@@ -178,7 +180,7 @@ Partial Public Class frmMain
             Beep()
             Return
         End If
-        bytDevice = CByte(lvwConfigEnhanced.FocusedItem.Tag)
+        bytDevice = CByte(lvwConfigEnhanced.SelectedItems(0).Tag)
         DoubleSwitchTargets(bytDevice, 0, 0, 0, 0)
     End Sub
 
@@ -193,7 +195,7 @@ Partial Public Class frmMain
             Beep()
             Return
         End If
-        bytDevice = CByte(lvwConfigEnhanced.FocusedItem.Tag)
+        bytDevice = CByte(lvwConfigEnhanced.SelectedItems(0).Tag)
         ' Sensor targets are read once under select 1 and handed to both routines, so the switch
         ' list is built from the sensor list rather than read back. A zero first target makes each
         ' routine read its own list instead.
@@ -206,8 +208,8 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' Sets sequence trigger 85, copies one target list into all four target slots under select 0,
-    ''' then writes the same profile sequence to slots 0 to 3. A failing call silently skips the
-    ''' rest and leaves earlier writes in place.
+    ''' then writes the same profile sequence to slots 0 to 3. A failing call skips the rest,
+    ''' reports the error and leaves earlier writes in place.
     ''' </summary>
     Private Sub SetupSwitchProfileSeq(ByVal bytAddress As Byte)
         Dim Target1 As Byte
@@ -245,6 +247,7 @@ Partial Public Class frmMain
 
 
         Catch excpt As Exception
+            MessageBox.Show("Setting up the switch profile sequence on Device:" + bytAddress.ToString + " failed. " + excpt.Message, "Switch Profile")
         End Try
         Cursor.Current = Cursors.Default
     End Sub
@@ -281,6 +284,7 @@ Partial Public Class frmMain
             m_Cyvetia.SensorTargetsWrite(bytAddress, 2, True, Target1, Target2, Target3, Target4)
             m_Cyvetia.SensorTargetsWrite(bytAddress, 3, True, Target1, Target2, Target3, Target4)
         Catch excpt As Exception
+            MessageBox.Show("Duplicating the switch targets on Device:" + bytAddress.ToString + " failed. " + excpt.Message, "Switch Targets")
         End Try
         Cursor.Current = Cursors.Default
     End Sub
@@ -313,6 +317,7 @@ Partial Public Class frmMain
             m_Cyvetia.SensorTargetsWrite(bytAddress, 2, True, Target1, Target2, Target3, Target4)
             m_Cyvetia.SensorTargetsWrite(bytAddress, 3, True, Target1, Target2, Target3, Target4)
         Catch excpt As Exception
+            MessageBox.Show("Duplicating the sensor targets on Device:" + bytAddress.ToString + " failed. " + excpt.Message, "Sensor Targets")
         End Try
         Cursor.Current = Cursors.Default
     End Sub
@@ -341,12 +346,14 @@ Partial Public Class frmMain
         Dim Address As Byte
         If (lvwConfigEnhanced.SelectedItems.Count <> 1) Then
             Beep()
+            frmAdvDTR.Dispose()
             Return
         End If
-        Address = CByte(lvwConfigEnhanced.FocusedItem.Tag)
+        Address = CByte(lvwConfigEnhanced.SelectedItems(0).Tag)
         ' The device type comes from ECDArray, so an entry must exist for the selected address.
         frmAdvDTR.Prime(m_Cyvetia, Address, ECDArray(Address).DeviceType)
         frmAdvDTR.ShowDialog()
+        frmAdvDTR.Dispose()
     End Sub
 
     Private Sub mnuControllerRunMode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuControllerRunMode.Click
