@@ -13,7 +13,7 @@ Partial Public Class frmMain
 	Inherits System.Windows.Forms.Form
 	
     ''' <summary>
-    ''' Changes the focused device's short address. If another device already holds the new address,
+    ''' Changes the selected device's short address. If another device already holds the new address,
     ''' it offers a swap or, with Ctrl held, a duplicate.
     ''' </summary>
     Private Sub DoChange()
@@ -34,7 +34,7 @@ Partial Public Class frmMain
         End If
 
         'Get the old address
-        byOldAddress = lvwDevices.FocusedItem.Tag
+        byOldAddress = lvwDevices.SelectedItems(0).Tag
         'Get the new address
         sMessage = "Enter the new address for the device " & byOldAddress.ToString & "."
         sInput = InputBox(sMessage, "Change Address", byOldAddress.ToString)
@@ -42,7 +42,7 @@ Partial Public Class frmMain
         If sInput.Length = 0 Then Return
 
         'Convert the new address to a numeric value
-        If (Val(sInput) < 0) Or (Val(sInput) > 63) Then
+        If (Not Byte.TryParse(sInput, byNewAddress)) OrElse (byNewAddress > 63) Then
             sMessage = "Invalid address." & vbCrLf & "Enter an address between 0 and 63."
             MessageBox.Show(sMessage, "Invalid Address", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
@@ -80,13 +80,13 @@ Partial Public Class frmMain
                     ' result.
                     ECGArray(byNewAddress).QueryResult = clsECG.ResultEnum.RESULT_ERROR
 
-                    ' Display style 2 rebuilds the whole list. Other styles edit only the focused
+                    ' Display style 2 rebuilds the whole list. Other styles edit only the selected
                     ' item in place.
                     If My.Settings.DisplayStyle = 2 Then
                         Call RefreshListView()
                     Else
                         'Change the devices address in the listview
-                        With lvwDevices.FocusedItem
+                        With lvwDevices.SelectedItems(0)
                             .Tag = byNewAddress
                             .Text = byNewAddress.ToString("00")
                         End With
@@ -131,7 +131,7 @@ Partial Public Class frmMain
                                 End With
                             End If
                             'Change the devices address in the listview
-                            With lvwDevices.FocusedItem
+                            With lvwDevices.SelectedItems(0)
                                 .Tag = byNewAddress
                                 .Text = byNewAddress.ToString("00")
                             End With
@@ -157,7 +157,7 @@ Partial Public Class frmMain
                 If My.Settings.DisplayStyle = 2 Then
                     Call RefreshListView()
                 Else
-                    With lvwDevices.FocusedItem
+                    With lvwDevices.SelectedItems(0)
                         .Tag = byNewAddress
                         .Text = byNewAddress.ToString("00")
                     End With
@@ -184,7 +184,7 @@ Partial Public Class frmMain
         'Determine the default address
         If lvwDevices.SelectedItems.Count = 1 Then
             ' Without exactly one selected device, the suggested address stays 0.
-            byAddress = lvwDevices.FocusedItem.Tag
+            byAddress = lvwDevices.SelectedItems(0).Tag
         End If
 
         'Get the address of the device to change
@@ -193,7 +193,7 @@ Partial Public Class frmMain
         If sInput.Length = 0 Then Exit Sub
 
         'Convert the new address to a numeric value
-        If (Val(sInput) < 0) Or (Val(sInput) > 255) Then
+        If Not Byte.TryParse(sInput, byAddress) Then
             sMessage = "Invalid device address." & vbCrLf & "Enter an address between 0 and 255."
             MessageBox.Show(sMessage, "Invalid Address", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
@@ -605,8 +605,8 @@ Partial Public Class frmMain
                     Call SetIdentifyStyle(IdentifyEnum.IDENTIFY_NONE)
                 End If
             End If
-            dlgAddress.Dispose()
         End If
+        dlgAddress.Dispose()
 
         'Proceed with the operation
         If blnCancel = False Then
@@ -884,12 +884,11 @@ Partial Public Class frmMain
 
         'Increment progress bar on the scanning tab
         Try
-            ' A failure while stepping pbScan resets pbScanEnhanced, not pbScan. The search below
-            ' runs either way.
-            If pbScan.Value + 1 = pbScan.Maximum Then
-                pbScan.Value = pbScan.Minimum
+            ' A failure while stepping resets the bar. The search below runs either way.
+            If pbScanEnhanced.Value + 1 = pbScanEnhanced.Maximum Then
+                pbScanEnhanced.Value = pbScanEnhanced.Minimum
             Else
-                pbScan.Value = pbScan.Value + 1
+                pbScanEnhanced.Value = pbScanEnhanced.Value + 1
             End If
         Catch t
             'Reset the progress bar

@@ -57,6 +57,11 @@ Public Class AnalyzeTests
     Public Sub ChangeSwapsTwoAddressesOnTheLine()
         Using w As WizardHarness = Scanned()
             w.ClickItem("lvwDevices", 3)
+            ' An address that is no whole number is refused.
+            Assert.True(w.Job("butAddress", "1.5", DialogResult.OK))
+            Assert.Contains("Enter an address between 0 and 63.", w.Said)
+            ' The selected device is the one changed, wherever the keyboard focus rests.
+            w.Find(Of ListView)("lvwDevices").Items(0).Focused = True
             Assert.True(w.Job("butAddress", "1", DialogResult.Yes))
             Assert.Contains("Do you want to swap address 3 with address 1?", w.Said)
 
