@@ -219,11 +219,10 @@ Partial Public Class frmMain
     End If
     ' just to be safe, look for any fits
     Try
-      ' AndAlso and And share precedence and And never short-circuits, so Response(1) is read even
-      ' when the length test is false. A reply shorter than two bytes then throws and is reported
-      ' by the Catch instead of ending the search. The search ends only on a three-byte reply with
-      ' bit 0 of the first byte clear and a zero second byte.
-      If Response.Length = 3 AndAlso Not GetBit(Response(0), 0) And (Response(1) = 0) Then
+      ' Every test short-circuits, so Response(0) and Response(1) are read only after the length
+      ' test passes. The search ends only on a three-byte reply with bit 0 of the first byte clear
+      ' and a zero second byte.
+      If Response.Length = 3 AndAlso Not GetBit(Response(0), 0) AndAlso (Response(1) = 0) Then
         ' no fits, end the search
         EndSearch()
       End If
@@ -908,6 +907,7 @@ Partial Public Class frmMain
           ' set the bit on because we did it on the controller
           clsECG.Groups = SetBit(clsECG.Groups, bytGroupNum, add)
           SetECG(bytDevice)
+          bytDevice += 1
         Next
       Case 1  ' Broadcast unaddressed
         If lvwConfig.SelectedItems.Count > 0 Then
