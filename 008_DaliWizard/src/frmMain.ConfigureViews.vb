@@ -289,6 +289,7 @@ Partial Public Class frmMain
         '
         If lvwConfig.SelectedItems.Count = 0 Then
             Beep()
+            formArcLevel.Dispose()
             Exit Sub
         End If
         '
@@ -306,6 +307,7 @@ Partial Public Class frmMain
             txtArcLevel.SelectAll() 'select content of text box
             '
         End If
+        formArcLevel.Dispose()
         '
     End Sub
 
@@ -583,7 +585,7 @@ Partial Public Class frmMain
             ElseIf Val(strValue) > 255.0 Then
                 bytLevel = 255
             Else
-                bytLevel = Convert.ToByte(strValue)
+                bytLevel = CByte(Val(strValue))
             End If
             Return True
         End If
@@ -887,7 +889,7 @@ Partial Public Class frmMain
             EnableFadeBox(txtFadeRate, True, CByte(bytResp(1) And &HF), 1) 'fade rate bits set to LSB's
         End If
         '
-        pbConfig.Value = 2 * (pbConfig.Maximum \ 6)
+        pbConfig.Value = 6 * (pbConfig.Maximum \ 6)
         'query physical minimum output level
         DaliSend(2, bytAddress, False, 154, bytResp, False)
         If IsNothing(bytResp) Then
