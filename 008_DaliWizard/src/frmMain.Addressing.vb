@@ -805,7 +805,7 @@ Partial Public Class frmMain
             MoveAddress(tempAddress, m_SwapAddress)
         End If
         '
-        If m_TargetAddress = m_TotalAddresses Then
+        If m_TargetAddress = m_TotalAddresses - 1 Then
             m_SwapAddress = m_TargetAddress
             txtSwap.Text = m_SwapAddress.ToString
             pmt = "Ordering the DALI devices has been completed."

@@ -34,6 +34,12 @@ Public Class AddressingTests
             Assert.Equal(10003UI, w.SerialAt(0))
             Assert.Equal(10001UI, w.SerialAt(2))
             Assert.Equal(1D, w.Find(Of NumericUpDown)("nudTarget").Value)
+
+            ' Giving the last of the four devices its target address ends the ordering.
+            w.Find(Of NumericUpDown)("nudTarget").Value = 3
+            Assert.True(w.Job("butSetAddress", DialogResult.OK), w.Said)
+            Assert.Contains("Ordering the DALI devices has been completed.", w.Said)
+            Assert.Equal(3D, w.Find(Of NumericUpDown)("nudTarget").Value)
         End Using
     End Sub
 End Class
