@@ -6,7 +6,7 @@ Public Class frmScan
         If chkFastscan.Checked AndAlso optGroup.Checked Then
             optDeviceType.Checked = True
         End If
-        optGroup.Enabled = Not chkFastscan.Checked
+        optGroup.Enabled = Not chkFastscan.Checked AndAlso Not m_Enhanced
     End Sub
     Private Sub optScanAll_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optScanAll.CheckedChanged
         If optScanAll.Checked Then
@@ -25,7 +25,7 @@ Public Class frmScan
             chkFastscan.Checked = False
         End If
     End Sub
-    Private m_Enhanced As Boolean
+    Private m_Enhanced As Boolean = True
     Public Property ScanEnhanced() As Boolean
         Get
             Return m_Enhanced
@@ -96,9 +96,8 @@ Public Class frmScan
     End Property
 
     Private Sub frmScan_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Writes the field directly, so none of the ScanEnhanced setter's control changes run
-        ' here.
-        m_Enhanced = True
+        ' The default of m_Enhanced is set where it is declared, so a value set through
+        ' ScanEnhanced before the form is shown is kept here.
     End Sub
 
     Private Sub butOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butOK.Click
