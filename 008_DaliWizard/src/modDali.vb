@@ -631,9 +631,9 @@ Module modDali
                     Case Else
                         ExtendedCmdText = "Reserved"
                 End Select
-            ' FailureStatusText names each set failure bit by calling this function with &HFC and
-            ' the bit number. Editing the &HFC sub-tables therefore changes the failure texts
-            ' shown in StatusText.
+            ' FailureStatusText names each set failure bit by calling this function with the
+            ' failure table code (&HFC or &HF1) and the bit number. Editing those sub-tables
+            ' therefore changes the failure texts shown in StatusText.
             Case DALI_DEVICETYPE_DISCHARGE
 
                 Select Case bytCmd
@@ -1181,11 +1181,15 @@ Module modDali
     ' Return the respective failure test for the bytStatus value
     Public Function FailureStatusText(ByVal bytDeviceType As Byte, ByVal bytStatus As Byte) As String
         Dim I As Byte
+        Dim bytFailCmd As Byte = &HF1
 
         FailureStatusText = String.Empty
 
+        ' Emergency and discharge gear keep their failure names in the &HFC table, other types in &HF1.
+        If bytDeviceType = DALI_DEVICETYPE_EMERGENCY Or bytDeviceType = DALI_DEVICETYPE_DISCHARGE Then bytFailCmd = &HFC
+
         ' 0 means no failures and 255 is shown as "-". Any other value lists each set bit's name,
-        ' taken from the &HFC table of the device type.
+        ' taken from the failure table of the device type.
         If bytStatus = 0 Then
             FailureStatusText = "No failures"
         ElseIf bytStatus = &HFF Then
@@ -1194,7 +1198,7 @@ Module modDali
             ' Bits are listed from 0 up, and Mid$ removes the leading ", " afterwards.
             For I = 0 To 7
                 If GetBit(bytStatus, I) Then
-                    FailureStatusText &= ", " & ExtendedCmdText(bytDeviceType, &HFC, I)
+                    FailureStatusText &= ", " & ExtendedCmdText(bytDeviceType, bytFailCmd, I)
                 End If
             Next
 
