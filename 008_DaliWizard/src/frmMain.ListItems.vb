@@ -228,7 +228,7 @@ Partial Public Class frmMain
             If lvwDevices.SelectedItems.Count <> 1 Then
                 Beep()
             Else
-                bytCommand = CType(lvwDevices.FocusedItem.Tag, Byte)
+                bytCommand = CType(lvwDevices.SelectedItems(0).Tag, Byte)
                 DaliSend(RenleLio.Comms.CommsMode.ADDRESS, bytCommand, False, bytCommand2, Reply, False)
             End If
         ElseIf DaliWizard.PageIndex = 5 Then
@@ -242,14 +242,14 @@ Partial Public Class frmMain
             If lvwDevices.SelectedItems.Count <> 1 Then
                 Beep()
             Else
-                bytAddress = CType(lvwDevices.FocusedItem.Tag, Byte)
+                bytAddress = CType(lvwDevices.SelectedItems(0).Tag, Byte)
                 ReadMemory(bytAddress)
             End If
         ElseIf DaliWizard.PageIndex = 5 Then
             If lvwConfig.SelectedItems.Count <> 1 Then
                 Beep()
             Else
-                bytAddress = CType(lvwConfig.FocusedItem.Tag, Byte)
+                bytAddress = CType(lvwConfig.SelectedItems(0).Tag, Byte)
                 ReadMemory(bytAddress)
             End If
         End If
