@@ -46,9 +46,6 @@ Partial Public Class frmMain
             sMessage = "Invalid address." & vbCrLf & "Enter an address between 0 and 63."
             MessageBox.Show(sMessage, "Invalid Address", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
-        Else
-            ' Only values from 0 to 63, the short address range, reach this conversion.
-            byNewAddress = Convert.ToByte(sInput)
         End If
 
         'Has the user simply clicked ok?
@@ -193,13 +190,11 @@ Partial Public Class frmMain
         If sInput.Length = 0 Then Exit Sub
 
         'Convert the new address to a numeric value
+        ' This prompt accepts any byte, 0 to 255, unlike the 0 to 63 range in DoChange.
         If Not Byte.TryParse(sInput, byAddress) Then
             sMessage = "Invalid device address." & vbCrLf & "Enter an address between 0 and 255."
             MessageBox.Show(sMessage, "Invalid Address", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
-        Else
-            ' This prompt accepts any byte, 0 to 255, unlike the 0 to 63 range in DoChange.
-            byAddress = Convert.ToByte(sInput)
         End If
 
         'Ask the user if they want to clear the address

@@ -157,10 +157,11 @@ Partial Public Class frmMain
 
             If (My.Settings.DisplayStyle = DisplayEnum.DISPLAY_DEVICETYPE) Then
 
-                If (LVW_GROUP_OFFSET + ECGArray(bytAddress).DeviceType < lvwListView.Groups.Count) Then
-                    ' The device type group index is the offset plus the type. Type 6 gives group
-                    ' 25.
-                    lvwItem.Group = lvwListView.Groups.Item(LVW_GROUP_OFFSET + ECGArray(bytAddress).DeviceType)
+                ' The device type group index is the offset plus the type. Type 6 gives group
+                ' 25.
+                GroupIndex = LVW_GROUP_OFFSET + ECGArray(bytAddress).DeviceType
+                If (GroupIndex < lvwListView.Groups.Count) Then
+                    lvwItem.Group = lvwListView.Groups.Item(GroupIndex)
                 End If
 
             End If

@@ -552,8 +552,6 @@ Partial Public Class frmMain
             MessageBox.Show(strText, "Invalid Address", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If
-
-        bytNewAddress = Convert.ToByte(strReply)
         If bytNewAddress = bytOldAddress Then
             strText = "The new address is the same as the old address." + vbCrLf + "No action has been taken."
             MessageBox.Show(strText, "Change Address", MessageBoxButtons.OK, MessageBoxIcon.Information)
