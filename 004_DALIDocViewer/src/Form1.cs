@@ -505,6 +505,8 @@ namespace DALIDocViewer
         {
             m_PollThread =  new Thread(new ThreadStart(PollButtons));
             m_PollThread.Priority = ThreadPriority.Normal;
+            // A background thread ends with the form, however the form is closed.
+            m_PollThread.IsBackground = true;
             m_PollThread.Start();        }
 
         private void LoadConfigFile()
@@ -650,7 +652,7 @@ namespace DALIDocViewer
                 string sfName = Path.Combine(AppPath,FileName);
                 StreamReader r = new StreamReader(Path.Combine(AppPath,FileName));
                 hScreen = new Bitmap(r.BaseStream);
-                loadedImage = Image.FromHbitmap(hScreen.GetHbitmap());
+                loadedImage = new Bitmap(hScreen);
                 m_FileName = FileName;
                 resizePictureArea();
             }
@@ -1184,12 +1186,21 @@ namespace DALIDocViewer
         private void tmrRestart_Tick(object sender, System.EventArgs e)
         {
             // The marker is deleted before reloading so one file triggers one reload; the page is
-            // reset first so LoadCurrentPage shows page 0.
+            // reset first so LoadCurrentPage shows page 0. A config file that cannot be read is
+            // traced and closed, so it can be mended, and the project already loaded stays.
             if(File.Exists(m_FileRestart) == true)
             {
                 File.Delete(m_FileRestart);
                 m_CurrentPage = 0;
-                LoadConfigFile();
+                try
+                {
+                    LoadConfigFile();
+                }
+                catch (Exception ex)
+                {
+                    m_File.Close();
+                    SendTrace("08Invalid config: " + ex.Message);
+                }
                 SetCurrentPage(0);
             }
         }

@@ -203,6 +203,22 @@ namespace DALI.Tests.DocViewer
                 v.Call("tmrRestart_Tick");
                 Assert.Equal("DALI Maps: Lobby", v.Form.Text);
                 Assert.False(File.Exists(v.In("RestartFile.txt")));
+
+                // A config file that cannot be read is traced, and the loaded project stays.
+                string good = File.ReadAllText(xml);
+                File.WriteAllText(xml, "<PageHome>");
+                v.Button(1).PerformClick();
+                using (Broadcasts trace = new Broadcasts(1234))
+                {
+                    File.WriteAllText(v.In("RestartFile.txt"), "");
+                    v.Call("tmrRestart_Tick");
+                    Assert.Contains("08Invalid config: ", trace.Next());
+                }
+                Assert.Equal("DALI Maps: Lobby", v.Form.Text);
+                File.WriteAllText(xml, good.Replace("Lobby", "Hall"));
+                File.WriteAllText(v.In("RestartFile.txt"), "");
+                v.Call("tmrRestart_Tick");
+                Assert.Equal("DALI Maps: Hall", v.Form.Text);
             }
         }
 
