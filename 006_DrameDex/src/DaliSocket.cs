@@ -480,8 +480,8 @@ namespace DrameDex
 
         /// <summary>
         /// The software field is read at offset 17 when byte 16 is a space, otherwise at offset 28,
-        /// and the ROM field is read from offsets 36 to 44. Only sHardWare is returned, and it is
-        /// never filled in, so the result is always empty.
+        /// and the ROM field is read from offsets 36 to 44. Both are returned, trimmed and joined
+        /// by a space; no reply gives an empty string.
         /// </summary>
         public string SystemCmd_Version(int nCountollerID)
         {
@@ -552,7 +552,7 @@ namespace DrameDex
 
 
 
-            return sHardWare;
+            return (sSoftWare.Trim() + " " + sROM.Trim()).Trim();
 
         }
 
@@ -1534,9 +1534,10 @@ namespace DrameDex
 
         /// <summary>
         /// Writes the frame, then polls until the gateway starts answering or about ten seconds
-        /// pass. On a reply it waits 50 ms and does one Read into m_In, so a reply longer than 120
-        /// bytes, or split across packets, is only partly captured. m_In is never cleared, so bytes
-        /// past the end of a short reply still hold an older answer. An exception closes both the
+        /// pass. On each packet it waits 50 ms and reads it into m_In, until the "*" that ends the
+        /// reply, so a reply split across packets is read whole; one longer than 120 bytes is only
+        /// partly captured. m_In is cleared first, so bytes past the end of a short reply read as
+        /// 0, not as an older answer. An exception closes both the
         /// stream and the client, after which IsOpen reports false and Open must be called again.
         /// </summary>
         public bool SendMsg(byte[] byteMsg)
@@ -1547,6 +1548,8 @@ namespace DrameDex
             bool bWaiting = true;
 
             t2 = System.DateTime.Now;
+            int nRead = 0;
+            Array.Clear(m_In, 0, m_In.Length);
 
             try
             {
@@ -1559,9 +1562,9 @@ namespace DrameDex
                     if (netStream.DataAvailable)
                     {
                         System.Threading.Thread.Sleep(50);
-                        netStream.Read(m_In, 0, m_In.Length);
+                        nRead += netStream.Read(m_In, nRead, m_In.Length - nRead);
                         m_DataIn = System.DateTime.Now;
-                        bWaiting = false;
+                        bWaiting = m_In[nRead - 1] != '*' && nRead < m_In.Length;
                         bRet = true;
                     }
 

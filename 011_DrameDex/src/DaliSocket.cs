@@ -1540,9 +1540,10 @@ namespace DrameDex
         }
 
         /// <summary>
-        /// Writes the whole array, then waits for the first data to arrive. It sleeps 50 ms so more
-        /// of the reply can arrive, and does one Read into m_In. If nothing arrives before the
-        /// timeout it returns false. Any exception closes the stream and the client, so IsOpen then
+        /// Writes the whole array, then waits for the first data to arrive. On each packet it
+        /// sleeps 50 ms so more of the reply can arrive, and reads into m_In, until the "*" that
+        /// ends the reply; m_In is cleared first. If nothing arrives before the timeout it returns
+        /// false. Any exception closes the stream and the client, so IsOpen then
         /// reports false.
         /// </summary>
         public bool SendMsg(byte[] byteMsg)
@@ -1550,6 +1551,8 @@ namespace DrameDex
            DateTime dtStart = System.DateTime.Now;
            bool bRet = false;
            bool bWait = true;
+           int nRead = 0;
+           Array.Clear(m_In, 0, m_In.Length);
            
            try
            {
@@ -1559,11 +1562,10 @@ namespace DrameDex
                 if(netStream.DataAvailable)
                 {
                     Thread.Sleep(50);
-                    // Only one Read is made. A reply that arrives in pieces after the 50 ms pause
-                    // is left in the stream for the next call to pick up.
-                    netStream.Read(m_In, 0, m_In.Length);
+                    // A reply that arrives in pieces is read on until the "*" that ends it.
+                    nRead += netStream.Read(m_In, nRead, m_In.Length - nRead);
                     m_DataIn = System.DateTime.Now;
-                    bWait = false;
+                    bWait = m_In[nRead - 1] != '*' && nRead < m_In.Length;
                     bRet = true;
                 }
                 TimeSpan ts = System.DateTime.Now.Subtract(dtStart);

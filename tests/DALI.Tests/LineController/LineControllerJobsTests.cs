@@ -1,6 +1,8 @@
 using System.Net;
 using System.Net.Sockets;
 using System.Text;
+using System.Threading;
+using System.Threading.Tasks;
 using DALI.Tests.Support;
 using DrameDex;
 using RenleLio;
@@ -35,8 +37,36 @@ namespace DALI.Tests
 
                 socket.DaliSend(DaliSocket.AT_BALLAST, 9, false, DaliSocket.CMD_QUERY_BALLAST, out reply);
                 Assert.Equal(0x52, reply[0]);                                   // nobody at 9
+                Assert.Equal("v2700 ROM v1.00", socket.SystemCmd_Version(1));
                 socket.Close();
             }
+
+            // A controller whose answer comes in two packets, 200 ms apart: the answer is read whole.
+            TcpListener controller = new TcpListener(IPAddress.Parse("127.0.0.41"), 1001);
+            controller.Start();
+            Task answer = Task.Run(() =>
+            {
+                using (TcpClient client = controller.AcceptTcpClient())
+                {
+                    NetworkStream stream = client.GetStream();
+                    stream.Read(new byte[64], 0, 64);
+                    byte[] frame = Encoding.ASCII.GetBytes("$001130006000QZ\0" + "00*");
+                    stream.Write(frame, 0, 12);
+                    Thread.Sleep(200);
+                    stream.Write(frame, 12, frame.Length - 12);
+                    stream.Read(new byte[64], 0, 64);
+                }
+            });
+            DaliSocket split = new DaliSocket();
+            split.IPAddress = "127.0.0.41";
+            split.Loop = 0;
+            Assert.True(split.Open());
+            byte[] whole;
+            split.DaliSend(DaliSocket.AT_BALLAST, 1, false, DaliSocket.CMD_QUERY_ACTUAL_LEVEL, out whole);
+            split.Close();
+            controller.Stop();
+            Assert.Equal(new byte[] { 0x51, (byte)'Z' }, new[] { whole[0], whole[1] });
+            answer.Wait();
         }
 
         [Fact]
