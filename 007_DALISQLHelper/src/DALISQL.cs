@@ -380,7 +380,8 @@ namespace DALISQLHelper
 		}
         /// <summary>
         /// The name is trimmed and cut to 30 characters before insert, and the shortened name is
-        /// written back into dg so the caller sees what was stored.
+        /// written back into dg so the caller sees what was stored. A failed insert is written to
+        /// the console and thrown on to the caller.
         /// </summary>
         public void InsertSchedule(DALISchedule dg)
         {
@@ -398,8 +399,7 @@ namespace DALISQLHelper
 					Suspended = "0";
 
 				string SchName = dg.SchName;
-				// A null SchName throws here and the insert is skipped, with only a console
-				// message.
+				// A null SchName throws here and the insert is skipped.
 				SchName = SchName.Trim();
 				int nLength=SchName.Length;
 				if (nLength > 30)
@@ -427,6 +427,7 @@ namespace DALISQLHelper
 			catch(Exception e)
 			{
 				Console.WriteLine(e.Message);
+				throw;
 			}
 		}
         /// <summary>

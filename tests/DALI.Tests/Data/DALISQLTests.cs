@@ -70,6 +70,9 @@ namespace DALI.Tests.Data
 
             m_Sql.DeleteSchedules(stored.SchID);
             Assert.Empty(Schedules(m_Sql.GetSQLSchedule(false)));
+
+            // An insert on a connection that is not open tells its caller.
+            Assert.Throws<InvalidOperationException>(() => new DALISQL().InsertSchedule(schedule));
         }
 
         [Fact]
