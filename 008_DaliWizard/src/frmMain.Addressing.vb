@@ -619,6 +619,7 @@ Partial Public Class frmMain
 
     Private Sub QuerySection(bytAddress As Byte)
         Dim bytDeviceType As Byte
+        Dim bytSection As Byte
         Dim strSection As String
 
         ' Only devices marked as found are queried; all others just beep.
@@ -639,7 +640,10 @@ Partial Public Class frmMain
                 Case "tpExtended"
                     bytDeviceType = ECGArray(bytAddress).DeviceType
                     PrimeExtendedCommands(bytDeviceType)
-                    QueryExtended(bytAddress, bytDeviceType)
+                    ' The tab opens on the first section listed for the device type, as a query
+                    ' from the list would; a type with no sections lists nothing.
+                    If cboExtendedQuery.SelectedItem IsNot Nothing Then bytSection = CByte(DirectCast(cboExtendedQuery.SelectedItem, ListItem).ID)
+                    QueryExtended(bytAddress, bytSection)
                 Case Else
                     Beep()
             End Select

@@ -235,6 +235,7 @@ Public Class ConfigureTests
             Dim rows As ListView = w.Find(Of ListView)("lvwExtended")
             ShowTab(w, "tpExtended", 1)
             Assert.Equal("GENERAL", w.Find(Of ComboBox)("cboExtendedQuery").Text)
+            Assert.Equal(9, rows.Items.Count)                               ' selecting the device reads its first section
             Dim mark As Integer = w.Output.Length
             w.Click("butExtendedQuery")
             ' Queries 241, 243-249 and the extended version, each after ENABLE DEVICE TYPE 1.
