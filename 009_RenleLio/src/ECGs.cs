@@ -170,8 +170,8 @@ namespace RenleLio
         }
 
         /// <summary>
-        /// Writes DC rather than this instance. Errors are only written to the console, so the
-        /// caller gets no sign of a failed save.
+        /// Writes DC rather than this instance. Errors are written to the console and thrown on to
+        /// the caller, which reports them.
         /// </summary>
         public void PageHomeSave(ECGs DC,string flieName)
         {
@@ -197,6 +197,7 @@ namespace RenleLio
             catch(Exception dumpEx)
             {
                 Console.WriteLine(dumpEx.Message);
+                throw;
             }
         }
 

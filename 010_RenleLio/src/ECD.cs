@@ -155,7 +155,7 @@ namespace RenleLio
 		}
 		/// <summary>
 		/// Serializes the object passed in, not this one, and overwrites any existing file. Errors
-		/// are only written to the console, so the caller cannot tell that saving failed.
+		/// are written to the console and thrown on to the caller.
 		/// </summary>
 		public void PageHomeSave(ECGs DC, string flieName)
 		{
@@ -174,6 +174,7 @@ namespace RenleLio
 			catch (Exception e) 
 			{
 				Console.WriteLine(e.Message);
+				throw;
 			}
 		}
 

@@ -60,6 +60,9 @@ namespace DALI.Tests
             Assert.Equal(5, found.ShortAddress);
             Assert.Equal(0, found.SeqID);
             Assert.False(loaded.FindControllingSwitch(4).IsFound);
+
+            // A save that cannot be written tells its caller, which shows the message.
+            Assert.Throws<DirectoryNotFoundException>(() => line.PageHomeSave(loaded, "/nonexistent/line.xml"));
         }
 
         [Fact]

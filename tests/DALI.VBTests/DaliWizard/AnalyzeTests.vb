@@ -148,6 +148,12 @@ Public Class AnalyzeTests
                 w.Member(Of MenuItem)("mnuECGSave").PerformClick()
                 Assert.True(w.AllAnswered())
                 Assert.Contains("SerialNumber=""10004""", IO.File.ReadAllText(file))
+                ' A file that cannot be written is reported, not taken as saved.
+                w.Answer(Sub(f) ChooseFile(f, "/proc/wizard-line.xml"))
+                w.Answer(DialogResult.OK)
+                w.Member(Of MenuItem)("mnuECGSave").PerformClick()
+                Assert.True(w.AllAnswered())
+                Assert.StartsWith("Save: ", w.Dialogs.Last())
 
                 ' The list forgets address 3; loading the file brings it back.
                 CType(w.Main.ECGArray(3), DaliWizard.clsECG).QueryResult = DaliWizard.clsECG.ResultEnum.RESULT_NOTFOUND
