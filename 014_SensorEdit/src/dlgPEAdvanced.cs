@@ -600,6 +600,7 @@ namespace SensorEdit
             SetNumValue(numTwilightOff, TwilightOff);
             SetNumValue(numTwilightOn,   TwilightOn);
 
+            m_TwilightPeOnly = !peUsePirandPE;
             rbPEandPIR.Checked = peUsePirandPE;
 
             // Filling the controls is not a user edit, so the flag is cleared.
@@ -608,8 +609,8 @@ namespace SensorEdit
 
 
         /// <summary>
-        /// Returns the stored copies rather than the live control values, except the PIR choice,
-        /// which is read from the radio button. Twilight levels are stored by Prime and UpdateAll.
+        /// Returns the stored copies rather than the live control values. Twilight levels and the
+        /// PIR choice are stored by Prime and UpdateAll.
         /// </summary>
         public void Extract(out byte Target1, out byte Target2, out byte Target3, out byte Target4, out byte btStep, out byte btTolerance, out byte btActionTime, out int TwilightOff, out int TwilightOn, out bool peUsePirandPE)
         {
@@ -622,7 +623,7 @@ namespace SensorEdit
             btActionTime  = m_PE_ActionTime;
             TwilightOff   = m_TwilightOff;
             TwilightOn    = m_TwilightOn;
-            peUsePirandPE = rbPEandPIR.Checked;
+            peUsePirandPE = !m_TwilightPeOnly;
 
             m_Dirty = false;
         }
@@ -652,6 +653,7 @@ namespace SensorEdit
 
             m_TwilightOff = (int)numTwilightOff.Value;
             m_TwilightOn = (int)numTwilightOn.Value;
+            m_TwilightPeOnly = !rbPEandPIR.Checked;
         }
 
 
