@@ -533,8 +533,16 @@ namespace DALIDocViewer
         {
             XmlSerializer serializer = new XmlSerializer(typeof(PageHome));
             m_File = new FileStream(fileName, FileMode.Open);
-            PageHome myPageHome = (PageHome)serializer.Deserialize(m_File);      // Read the Serialized Object with the help of Deserialize method
-            m_File.Close();
+            PageHome myPageHome;
+            try
+            {
+                myPageHome = (PageHome)serializer.Deserialize(m_File);      // Read the Serialized Object with the help of Deserialize method
+            }
+            finally
+            {
+                // A file that does not deserialize is closed too, so it can be mended and reloaded.
+                m_File.Close();
+            }
             return myPageHome;
         }
         #endregion
@@ -1187,7 +1195,7 @@ namespace DALIDocViewer
         {
             // The marker is deleted before reloading so one file triggers one reload; the page is
             // reset first so LoadCurrentPage shows page 0. A config file that cannot be read is
-            // traced and closed, so it can be mended, and the project already loaded stays.
+            // traced, and the project already loaded stays.
             if(File.Exists(m_FileRestart) == true)
             {
                 File.Delete(m_FileRestart);
@@ -1198,7 +1206,6 @@ namespace DALIDocViewer
                 }
                 catch (Exception ex)
                 {
-                    m_File.Close();
                     SendTrace("08Invalid config: " + ex.Message);
                 }
                 SetCurrentPage(0);
